@@ -1,0 +1,24 @@
+Partial Class RTPropertyControl
+    Inherits System.Windows.Forms.UserControl
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'RTPropertyControl
+        '
+        Me.Name = "RTPropertyControl"
+        Me.Size = New System.Drawing.Size(272, 376)
+
+    End Sub
+
+End Class
