@@ -1801,7 +1801,7 @@ Public Class GraphicDocument
     ''' The printer lives inside the current PageSettings, so assigning PageSettings also swaps the
     ''' printer.
     ''' </summary>
-    Public Property PrinterSettings() As System.Drawing.Printing.PrinterSettings
+    Public Property PrinterSettings() As System.Drawing.Printing.PrinterSettings Implements PrintPreviewFormInterface.PrinterSettings
         Get
             Return Me._pageSettings.PrinterSettings
         End Get
@@ -1935,7 +1935,7 @@ Public Class GraphicDocument
     ''' <summary>
     ''' The setter raises DirtyChanged on every assignment, even when the value does not change.
     ''' </summary>
-    Public Property Dirty(Optional ByVal e As DirtyChangeEventArgs = Nothing) As Boolean Implements PrintPreviewFormInterface.Item
+    Public Property Dirty(Optional ByVal e As DirtyChangeEventArgs = Nothing) As Boolean Implements PrintPreviewFormInterface.Dirty
         Get
             Return Me._dirty
         End Get

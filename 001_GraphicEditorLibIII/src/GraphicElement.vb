@@ -8,7 +8,6 @@ Imports System.Xml
 
 Imports C1.C1PrintDocument
 
-Imports GraphicEditorLibIII.PropertyEntryControl
 Imports C1.Win.C1Command
 
 ''' <summary>

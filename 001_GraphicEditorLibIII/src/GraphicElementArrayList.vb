@@ -31,7 +31,7 @@ Public Class GraphicElementArrayList
     ''' <summary>
     ''' Replacing an element through this setter raises no event.
     ''' </summary>
-    Public Overridable Property Item(ByVal index As Integer) As GraphicElement
+    Default Public Overridable Property Item(ByVal index As Integer) As GraphicElement
 		Get
 			Return CType(_array.Item(index), GraphicElement)
 		End Get

@@ -3,6 +3,7 @@ Imports System.Drawing.Printing
 Public Interface PrintPreviewFormInterface
 	Function documentRenderer() As C1.C1PrintDocument.C1PrintDocument
 	Property PageSettings() As PageSettings
+	Property PrinterSettings() As PrinterSettings
 	Sub applyPageSetup()
 
 	''' <summary>

@@ -1,4 +1,116 @@
 ''' <summary>
+''' Base row of the property list: a description label on the left and a value panel that the
+''' subclasses fill in initializeValueComponents. Edits are reported through PropertyChanged; a
+''' handler that refuses one clears e.success, and the row then shows e.newValue again.
+''' </summary>
+Public Class PropertyEntryControl
+    Inherits System.Windows.Forms.UserControl
+    Implements IPropertyElement
+
+    Public Event PropertyChanged(ByVal sender As PropertyEntryControl, ByVal e As PropertyChangedEvent)
+
+    Friend _content As PropertyContent
+    Friend _elements As ArrayList = New ArrayList
+    Friend _value As Object
+    Friend _descriptionLabel As Label
+    Friend _panelValue As Panel
+
+    Public Sub New()
+        MyBase.New()
+        createAll()
+    End Sub
+
+    Public Sub New(ByVal content As PropertyContent, ByVal description As String, ByVal value As Object)
+        MyBase.New()
+        createAll()
+        Me.PropertyContent = content
+        Me.Description = description
+        Me.Value = value
+    End Sub
+
+    Private Sub createAll()
+        _panelValue = New Panel
+        _panelValue.Dock = DockStyle.Fill
+        _descriptionLabel = New Label
+        With _descriptionLabel
+            .Dock = DockStyle.Left
+            .Width = 100
+            .TextAlign = ContentAlignment.MiddleLeft
+        End With
+        Me.BackColor = Color.White
+        Me.Controls.Add(_panelValue)
+        Me.Controls.Add(_descriptionLabel)
+        initializeValueComponents()
+        Me.Height = preferredHeight()
+    End Sub
+
+    Public Overridable Sub initializeValueComponents()
+    End Sub
+
+    Public ReadOnly Property PanelValue() As Panel
+        Get
+            Return _panelValue
+        End Get
+    End Property
+
+    Public ReadOnly Property DescriptionLabel() As Label
+        Get
+            Return _descriptionLabel
+        End Get
+    End Property
+
+    Public Property Description() As String
+        Get
+            Return _descriptionLabel.Text
+        End Get
+        Set(ByVal Value As String)
+            _descriptionLabel.Text = Value
+        End Set
+    End Property
+
+    Public Overridable Property Value() As Object
+        Get
+            Return _value
+        End Get
+        Set(ByVal Value As Object)
+            _value = Value
+        End Set
+    End Property
+
+    Public Property PropertyContent() As PropertyContent Implements IPropertyElement.PropertyContent
+        Get
+            Return _content
+        End Get
+        Set(ByVal Value As PropertyContent)
+            _content = Value
+        End Set
+    End Property
+
+    Public Property Elements() As ArrayList Implements IPropertyElement.Elements
+        Get
+            Return _elements
+        End Get
+        Set(ByVal Value As ArrayList)
+            _elements = Value
+        End Set
+    End Property
+
+    Public Overridable Function preferredHeight() As Integer Implements IPropertyElement.preferredHeight
+        Return 16
+    End Function
+
+    Public Sub applyLayout() Implements IPropertyElement.applyLayout
+        Me.Height = preferredHeight()
+    End Sub
+
+    Public Sub firePropertyChangedEvent(ByVal e As PropertyChangedEvent)
+        RaiseEvent PropertyChanged(Me, e)
+        If Not e.success Then Me.Value = e.newValue
+    End Sub
+
+End Class
+
+''' <summary>
 ''' Property row whose value is a borderless TextBox filling panelValue. Edits are committed when
 ''' the box loses focus.
 ''' </summary>

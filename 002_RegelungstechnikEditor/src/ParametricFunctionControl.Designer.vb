@@ -23,7 +23,7 @@ Partial Class ParametricFunctionControl
     Friend WithEvents PanelScale As System.Windows.Forms.Panel
     Friend WithEvents TrackBarScale As RegelungstechnikEditor.PositionWheel
     Friend WithEvents ButtonZeroScale As System.Windows.Forms.Button
-    Friend WithEvents MathPictureBox1 As GraphicEditorLibIII.RTMathPictureBox
+    Friend WithEvents MathPictureBox1 As RegelungstechnikEditor.RTMathPictureBox
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents C1ToolBar1 As C1.Win.C1Command.C1ToolBar
     Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
@@ -125,7 +125,7 @@ Partial Class ParametricFunctionControl
         Me.PanelScale = New System.Windows.Forms.Panel
         Me.TrackBarScale = New RegelungstechnikEditor.PositionWheel
         Me.ButtonZeroScale = New System.Windows.Forms.Button
-        Me.MathPictureBox1 = New GraphicEditorLibIII.RTMathPictureBox
+        Me.MathPictureBox1 = New RegelungstechnikEditor.RTMathPictureBox
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
         Me.PanelBottom.SuspendLayout()

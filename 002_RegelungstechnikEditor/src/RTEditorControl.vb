@@ -236,7 +236,7 @@ Public Class RTEditorControl
     End Sub
 
     Private Sub doc_CreateNewPath(ByVal sender As Object, ByVal e As GraphicEditorLibIII.PathEventArgs) Handles doc.CreateNewPath
-        e.path = New RTPathElement(doc, 1, ArrowType.Arrow)
+        e.path = New RTPathElement(doc, 1, ArrowType.SINGLE_ARROW)
         e.path.ContextMenu = C1ContextMenuPath
     End Sub
 
@@ -1209,7 +1209,7 @@ Public Class RTEditorControl
         editor.deselectAll()
 
         ' Same arrow settings and context menu as the paths that doc_CreateNewPath creates.
-        Dim path As New RTPathElement(editor.Document, 1, ArrowType.Arrow)
+        Dim path As New RTPathElement(editor.Document, 1, ArrowType.SINGLE_ARROW)
         path.ContextMenu = C1ContextMenuPath
 
         ' A new connection starts as two path points 50 units apart horizontally.
@@ -1331,7 +1331,7 @@ Public Class RTEditorControl
 
         ' Loesche die Gleichungen bei Dirty-Events, die so etwa Auswirkung auf die Gleichung haben
 
-        If e.action = DirtyChangeAction.SetProperty Then
+        If e.action = DirtyChangeAction.PROPERTYCHANGE Then
             If Equations Is Nothing Then
                 If e.dirty <> _dirty Then
                     _dirty = e.dirty
@@ -1398,7 +1398,7 @@ Public Class RTEditorControl
 
             End If
 
-        ElseIf e.action = DirtyChangeAction.Delete Then
+        ElseIf e.action = DirtyChangeAction.STRUCTURECHANGE Then
             Equations = Nothing
         End If
 

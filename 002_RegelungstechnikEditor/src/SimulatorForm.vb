@@ -1828,7 +1828,7 @@ Public Class SimulatorForm
     ''' of an inch: A4 (827 x 1169) with 100 margins gives 627 wide and 969 high in portrait, or 969
     ''' wide and 627 high in landscape.
     ''' </summary>
-    Public Sub applyPageSetup()
+    Public Sub applyPageSetup() Implements PrintPreviewFormInterface.applyPageSetup
         If PageSettings Is Nothing Then Exit Sub
 
         With PageSettings
@@ -1848,7 +1848,7 @@ Public Class SimulatorForm
     End Sub
 
     Friend _dirty As Boolean = False
-    Public Property Dirty(Optional ByVal e As DirtyChangeEventArgs = Nothing) As Boolean
+    Public Property Dirty(Optional ByVal e As DirtyChangeEventArgs = Nothing) As Boolean Implements PrintPreviewFormInterface.Dirty
         Get
             Return _dirty
         End Get
@@ -1958,7 +1958,7 @@ Public Class SimulatorForm
     ''' Wurzelortskurve (only if valid) and Formeln. Each plot is the image its control currently
     ''' shows; only the formula images are evaluated again.
     ''' </summary>
-    Public Function documentRenderer() As C1PrintDocument
+    Public Function documentRenderer() As C1PrintDocument Implements PrintPreviewFormInterface.documentRenderer
 
         ' Runs first so formulaImages matches the current formulas before renderFormulas reads it.
         SimulatorGeomerty.evaluateImages(Me)

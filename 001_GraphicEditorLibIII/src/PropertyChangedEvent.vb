@@ -1,0 +1,9 @@
+''' <summary>
+''' An edit in a property row: the row fills in newValue; a handler refuses the edit by clearing
+''' success and may put the value to show into newValue.
+''' </summary>
+Public Class PropertyChangedEvent
+    Inherits System.EventArgs
+    Public newValue As Object = Nothing
+    Public success As Boolean = True
+End Class
