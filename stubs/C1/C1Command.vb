@@ -197,9 +197,41 @@ Namespace C1.Win.C1Command
   Public Class C1CommandLink
     Inherits Component
 
-    Public Property Command As C1Command
-    Public Property Delimiter As Boolean
-    Public Property Text As String = ""
+    Private _command As C1Command
+    Private _delimiter As Boolean
+    Private _text As String = ""
+
+    Friend Event Changed As EventHandler
+
+    Public Property Command() As C1Command
+      Get
+        Return _command
+      End Get
+      Set(ByVal Value As C1Command)
+        _command = Value
+        RaiseEvent Changed(Me, EventArgs.Empty)
+      End Set
+    End Property
+
+    Public Property Delimiter() As Boolean
+      Get
+        Return _delimiter
+      End Get
+      Set(ByVal Value As Boolean)
+        _delimiter = Value
+        RaiseEvent Changed(Me, EventArgs.Empty)
+      End Set
+    End Property
+
+    Public Property Text() As String
+      Get
+        Return _text
+      End Get
+      Set(ByVal Value As String)
+        _text = Value
+        RaiseEvent Changed(Me, EventArgs.Empty)
+      End Set
+    End Property
 
     Public Sub New()
     End Sub
@@ -220,17 +252,26 @@ Namespace C1.Win.C1Command
       Next
     End Sub
 
+    Private Sub link_Changed(ByVal sender As Object, ByVal e As EventArgs)
+      RaiseEvent Changed(Me, EventArgs.Empty)
+    End Sub
+
     Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As C1CommandLink)
       MyBase.InsertItem(index, item)
+      AddHandler item.Changed, AddressOf link_Changed
       RaiseEvent Changed(Me, EventArgs.Empty)
     End Sub
 
     Protected Overrides Sub RemoveItem(ByVal index As Integer)
+      RemoveHandler Me(index).Changed, AddressOf link_Changed
       MyBase.RemoveItem(index)
       RaiseEvent Changed(Me, EventArgs.Empty)
     End Sub
 
     Protected Overrides Sub ClearItems()
+      For Each l As C1CommandLink In Me
+        RemoveHandler l.Changed, AddressOf link_Changed
+      Next
       MyBase.ClearItems()
       RaiseEvent Changed(Me, EventArgs.Empty)
     End Sub
@@ -298,6 +339,7 @@ Namespace C1.Win.C1Command
 
     Public Sub New()
       MyBase.New()
+      Dock = DockStyle.None
       GripStyle = ToolStripGripStyle.Hidden
     End Sub
 
