@@ -109,6 +109,12 @@ Partial Class EditorForm
     Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
     Friend WithEvents C1MainMenu1 As C1.Win.C1Command.C1MainMenu
     Friend WithEvents C1CommandRTTextBox As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink60 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandRTMultiplier As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink61 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandRTDivider As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink62 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandFilePageSetup As C1.Win.C1Command.C1Command
     Friend WithEvents C1CommandLink59 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandRTPictureBox As C1.Win.C1Command.C1Command
     Friend WithEvents C1CommandLink58 As C1.Win.C1Command.C1CommandLink
@@ -198,6 +204,12 @@ Partial Class EditorForm
         Me.C1CommandRTPictureBox = New C1.Win.C1Command.C1Command
         Me.C1CommandLink57 = New C1.Win.C1Command.C1CommandLink
         Me.C1CommandRTTextBox = New C1.Win.C1Command.C1Command
+        Me.C1CommandLink60 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandRTMultiplier = New C1.Win.C1Command.C1Command
+        Me.C1CommandLink61 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandRTDivider = New C1.Win.C1Command.C1Command
+        Me.C1CommandLink62 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandFilePageSetup = New C1.Win.C1Command.C1Command
         Me.C1CommandLink36 = New C1.Win.C1Command.C1CommandLink
         Me.C1CommandToolsShowGrid = New C1.Win.C1Command.C1Command
         Me.C1CommandLink37 = New C1.Win.C1Command.C1CommandLink
@@ -262,7 +274,7 @@ Partial Class EditorForm
         '
         'C1CommandMenuFile
         '
-        Me.C1CommandMenuFile.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink3, Me.C1CommandLink12, Me.C1CommandLink13, Me.C1CommandLink14, Me.C1CommandLink15, Me.C1CommandLink16, Me.C1CommandLink20, Me.C1CommandLink19, Me.C1CommandLink21, Me.C1CommandLink22})
+        Me.C1CommandMenuFile.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink3, Me.C1CommandLink12, Me.C1CommandLink13, Me.C1CommandLink14, Me.C1CommandLink15, Me.C1CommandLink16, Me.C1CommandLink20, Me.C1CommandLink19, Me.C1CommandLink62, Me.C1CommandLink21, Me.C1CommandLink22})
         Me.C1CommandMenuFile.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World)
         Me.C1CommandMenuFile.Name = "C1CommandMenuFile"
         Me.C1CommandMenuFile.Text = "Datei"
@@ -509,7 +521,7 @@ Partial Class EditorForm
         '
         'C1CommandMenuTools
         '
-        Me.C1CommandMenuTools.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink7, Me.C1CommandLink31, Me.C1CommandLink32, Me.C1CommandLink33, Me.C1CommandLink34, Me.C1CommandLink35, Me.C1CommandLink56, Me.C1CommandLink57, Me.C1CommandLink36, Me.C1CommandLink37})
+        Me.C1CommandMenuTools.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink7, Me.C1CommandLink31, Me.C1CommandLink32, Me.C1CommandLink33, Me.C1CommandLink34, Me.C1CommandLink35, Me.C1CommandLink56, Me.C1CommandLink57, Me.C1CommandLink60, Me.C1CommandLink61, Me.C1CommandLink36, Me.C1CommandLink37})
         Me.C1CommandMenuTools.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World)
         Me.C1CommandMenuTools.Name = "C1CommandMenuTools"
         Me.C1CommandMenuTools.Text = "Werkzeuge"
@@ -597,6 +609,33 @@ Partial Class EditorForm
         Me.C1CommandRTTextBox.Image = CType(resources.GetObject("C1CommandRTTextBox.Image"), System.Drawing.Image)
         Me.C1CommandRTTextBox.Name = "C1CommandRTTextBox"
         Me.C1CommandRTTextBox.Text = "Text"
+        '
+        'C1CommandLink60
+        '
+        Me.C1CommandLink60.Command = Me.C1CommandRTMultiplier
+        '
+        'C1CommandRTMultiplier
+        '
+        Me.C1CommandRTMultiplier.Name = "C1CommandRTMultiplier"
+        Me.C1CommandRTMultiplier.Text = "Multiplizierer"
+        '
+        'C1CommandLink61
+        '
+        Me.C1CommandLink61.Command = Me.C1CommandRTDivider
+        '
+        'C1CommandRTDivider
+        '
+        Me.C1CommandRTDivider.Name = "C1CommandRTDivider"
+        Me.C1CommandRTDivider.Text = "Dividierer"
+        '
+        'C1CommandLink62
+        '
+        Me.C1CommandLink62.Command = Me.C1CommandFilePageSetup
+        '
+        'C1CommandFilePageSetup
+        '
+        Me.C1CommandFilePageSetup.Name = "C1CommandFilePageSetup"
+        Me.C1CommandFilePageSetup.Text = "Seite einrichten..."
         '
         'C1CommandLink36
         '
@@ -713,6 +752,9 @@ Partial Class EditorForm
         Me.C1CommandHolder1.Commands.Add(Me.C1CommandHelpContent)
         Me.C1CommandHolder1.Commands.Add(Me.C1CommandHelpAbout)
         Me.C1CommandHolder1.Commands.Add(Me.C1CommandRTTextBox)
+        Me.C1CommandHolder1.Commands.Add(Me.C1CommandRTMultiplier)
+        Me.C1CommandHolder1.Commands.Add(Me.C1CommandRTDivider)
+        Me.C1CommandHolder1.Commands.Add(Me.C1CommandFilePageSetup)
         Me.C1CommandHolder1.Commands.Add(Me.C1CommandRTPictureBox)
         Me.C1CommandHolder1.LookAndFeel = C1.Win.C1Command.LookAndFeelEnum.Office2003
         Me.C1CommandHolder1.Owner = Me

@@ -241,6 +241,18 @@ Partial Public Class EditorForm
         RtEditorControl1.C1CommandRTTextBox_Click(sender, e)
     End Sub
 
+    Private Sub C1CommandToolsMultiplier_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles C1CommandRTMultiplier.Click
+        RtEditorControl1.C1CommandRTMultiplier_Click(sender, e)
+    End Sub
+
+    Private Sub C1CommandToolsDivider_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles C1CommandRTDivider.Click
+        RtEditorControl1.C1CommandRTDivider_Click(sender, e)
+    End Sub
+
+    Private Sub C1CommandFilePageSetup_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles C1CommandFilePageSetup.Click
+        RtEditorControl1.C1CommandPageSetup_Click(sender, e)
+    End Sub
+
     Private Sub C1CommandToolsShowGrid_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles C1CommandToolsShowGrid.Click
         RtEditorControl1.C1CommandShowGrid_Click(sender, e)
     End Sub
