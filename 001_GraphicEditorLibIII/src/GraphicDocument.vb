@@ -236,6 +236,26 @@ Public Class GraphicDocument
         Me.Editor.ScrollControlIntoView(Me._mousePuk)
     End Sub
 
+    ''' <summary>
+    ''' Under Mono a child control is at least one pixel large, so the puk under the cursor takes
+    ''' the mouse; its mouse events are handed to the document at the same point.
+    ''' </summary>
+    Private Sub _mousePuk_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseDown
+        Me.OnMouseDown(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
+    End Sub
+    Private Sub _mousePuk_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseMove
+        Me.OnMouseMove(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
+    End Sub
+    Private Sub _mousePuk_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseUp
+        Me.OnMouseUp(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
+    End Sub
+    Private Sub _mousePuk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _mousePuk.Click
+        Me.OnClick(e)
+    End Sub
+    Private Sub _mousePuk_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles _mousePuk.DoubleClick
+        Me.OnDoubleClick(e)
+    End Sub
+
     Private Sub _mousePuk_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _mousePuk.KeyPress
         If e.Handled = True Then Exit Sub
 
