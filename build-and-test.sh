@@ -7,7 +7,7 @@ dotnet build RegelungstechnikEditor.slnx -nologo -v q
 PACKAGES="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
 LOG=$(mktemp)
 set +e
-MONO_IOMAP=all xvfb-run -a mono "$PACKAGES/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$PACKAGES/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
   tests/RegelungstechnikEditor.Tests/bin/Debug/net48/RegelungstechnikEditor.Tests.dll -parallel none | tee "$LOG"
 RC=${PIPESTATUS[0]}
 set -e

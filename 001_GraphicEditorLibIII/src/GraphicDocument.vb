@@ -1165,11 +1165,12 @@ Public Class GraphicDocument
                         Dim h As Integer = Integer.Parse(reader.GetAttribute("paperHeight"))
                         Dim pName As String = Me.PageSettings.PaperSize.PaperName
                         Dim i As Integer = 0
-                        ' Paper is matched by width and height only; the saved name only triggers
-                        ' the lookup. An unmatched size becomes a custom size with the saved
-                        ' dimensions and sets invalidPaperSizeLoaded.
+                        ' Paper is matched by width and height only, to the hundredth of an inch
+                        ' that rounding a millimetre size may differ by (A4 is 826 or 827 wide);
+                        ' the saved name only triggers the lookup. An unmatched size becomes a
+                        ' custom size with the saved dimensions and sets invalidPaperSizeLoaded.
                         For Each p As Printing.PaperSize In paperSet
-                            If w = p.Width AndAlso h = p.Height Then
+                            If Math.Abs(w - p.Width) <= 1 AndAlso Math.Abs(h - p.Height) <= 1 Then
                                 pageSet.PaperSize = p
                                 Exit For
                             End If

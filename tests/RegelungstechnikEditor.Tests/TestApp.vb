@@ -28,4 +28,39 @@ Friend Module TestApp
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Runs a placing command of the main window and drops the element that follows the mouse at
+    ''' (x, y) with a mouse up, as a click on the canvas does.
+    ''' </summary>
+    Friend Function place(ByVal form As EditorForm, ByVal command As C1.Win.C1Command.C1Command, ByVal x As Integer, ByVal y As Integer) As GraphicElement
+        Dim doc As GraphicDocument = form.RtEditorControl1.RTEditor.Document
+        command.PerformClick()
+        Dim ge As GraphicElement = CType(doc.PaintJobs.PaintJobs(doc.PaintJobs.Count - 1), GraphicElement)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 0, x, y, 0)
+        doc.fireMouseMoveEvent(doc, e)
+        doc.fireMouseUpEvent(doc, e)
+        Return ge
+    End Function
+
+    ''' <summary>
+    ''' A connection from a free connection point of one element to a free one of another, as the
+    ''' editor builds it when the user draws it: an RTPathElement of two path points.
+    ''' </summary>
+    Friend Function connect(ByVal doc As GraphicDocument, ByVal source As GraphicElement2, ByVal target As GraphicElement2) As RTPathElement
+        Dim path As New RTPathElement(doc, 1, ArrowType.SINGLE_ARROW)
+        path.GraphicElements.Add(New RTRoundPathPoint(doc))
+        path.GraphicElements.Add(New RTRoundPathPoint(doc))
+        doc.PaintJobs.Add(path)
+        path.StartPathPoint.ConnectTo(freePoint(source))
+        path.EndPathPoint.ConnectTo(freePoint(target))
+        Return path
+    End Function
+
+    Private Function freePoint(ByVal ge As GraphicElement2) As ConnectionPoint
+        For Each cp As ConnectionPoint In ge.ConnectionPoints
+            If cp.Connections.Count = 0 Then Return cp
+        Next
+        Return Nothing
+    End Function
+
 End Module
