@@ -463,10 +463,10 @@ Public Class RTEditorControl
                 ' first start thread which will begin with starting the kernel
                 ' this way the kernel will start while the procesd dähler is drawn
                 Dim calcThread As New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf startCalculations))
-                ' The thread starts before the modal dialog is shown, so the kernel can boot while
-                ' the dialog is drawn. ShowDialog blocks until the dialog is closed, so the
+                ' The thread starts once the modal dialog is shown, so it cannot close the dialog
+                ' before it is open. ShowDialog blocks until the dialog is closed, so the
                 ' Equations test below only sees the result after that.
-                calcThread.Start()
+                AddHandler SimulatorProgress.Shown, Sub(s, ev) calcThread.Start()
 
                 ' then draw the dialog imediately
                 showSimulatorProgress()

@@ -1130,9 +1130,14 @@ Public Class TransformedEquations
             Console.Out.WriteLine(exc.ToString())
             Console.Out.WriteLine(exc.StackTrace)
         End Try
-        ' The form is closed whether the run succeeded or failed, because this runs after the Try.
+        ' The form is closed whether the run succeeded or failed, because this runs after the Try,
+        ' and on the thread that shows it.
         If Me.SimulatorProgress Is Nothing Then Return
-        Me.SimulatorProgress.Close()
+        If Me.SimulatorProgress.InvokeRequired Then
+            Me.SimulatorProgress.BeginInvoke(New MethodInvoker(AddressOf Me.SimulatorProgress.Close))
+        Else
+            Me.SimulatorProgress.Close()
+        End If
     End Sub
 
     ''' <summary>

@@ -63,4 +63,34 @@ Friend Module TestApp
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' The loop of a PT1 block with negative feedback, drawn in the main window: reference input w,
+    ''' sum point, PT1 block, branch point and output, the branch fed back to the sum point.
+    ''' </summary>
+    Friend Function drawPT1Loop(ByVal form As EditorForm) As RTElement
+        Dim doc As GraphicDocument = form.RtEditorControl1.RTEditor.Document
+        Dim input As RTInput = place(form, form.C1CommandToolsInput, 60, 100)
+        Dim sum As RTSumPoint = place(form, form.C1CommandToolsSumPoint, 160, 100)
+        Dim block As RTElement = place(form, form.C1CommandToolsElement, 300, 100)
+        Dim branch As RTBranchPoint = place(form, form.C1CommandToolsBranchPoint, 450, 100)
+        Dim output As RTOutput = place(form, form.C1CommandToolsOutput, 550, 100)
+        block.PropertyListEntryType.Value = "PT1"
+        connect(doc, input, sum)
+        connect(doc, sum, block)
+        connect(doc, block, branch)
+        connect(doc, branch, output)
+        Dim feedback As RTPathElement = connect(doc, branch, sum)
+        feedback.PropertyListEntryPathSumming.Value = "Negativ"
+        feedback.PropertyBooleanEntryFeedbackPath.Value = True
+        Return block
+    End Function
+
+    ''' <summary>Sets the Mathematica preferences as the preferences page does after a test.</summary>
+    Friend Sub connectKernel(ByVal form As EditorForm)
+        With form.RtEditorControl1.PrefProperties
+            .setPropertyBoolean("PREF_MATHEMATICA_ISINITIALIZED", True)
+            .setPropertyString("PREF_MATHEMATICA_CONNECTIONSTRING", "-linkmode launch -linkname 'math'")
+        End With
+    End Sub
+
 End Module
