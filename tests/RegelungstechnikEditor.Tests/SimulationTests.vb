@@ -23,4 +23,17 @@ Public Class SimulationTests
         Assert.True(eq.isValidRootLocus)
     End Sub
 
+    <Fact>
+    Public Sub BlockParametersReachTheValueSubstitution()
+        Dim form As EditorForm = newEditorForm()
+        Dim ctl As RTEditorControl = form.RtEditorControl1
+        Dim block As RTElement = drawPT1Loop(form)
+        block.PropertyVariableNumericValueKP.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "2"})
+        block.PropertyVariableNumericValueT1.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "0.5"})
+        Dim eq As New TransformedEquations(ctl, Nothing)
+        eq.setTransformationIDNumbers()
+        ' The input w has no signal yet, so only the PT1 block (number 1) has values: Kp and T1.
+        Assert.Equal("\!\(v\_1\_1\) -> 2.0, \!\(v\_2\_1\) -> 0.5", eq.createSubstitutionsToFormulaValuesInT())
+    End Sub
+
 End Class
