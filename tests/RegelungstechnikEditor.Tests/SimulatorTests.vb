@@ -10,7 +10,7 @@ Public Class SimulatorTests
         drawPT1Loop(form)
         connectKernel(form)
         Dim command As String = Nothing
-        whileShown(Of SimulatorForm)(Sub() form.C1CommandSimulatorStart.PerformClick(),
+        Call New Ui().run(Of SimulatorForm)(Sub() form.C1CommandSimulatorStart.PerformClick(),
             Sub(sim)
                 waitFor(Function() sim.FunctionControlResponse.IsUpToDate)
                 command = sim.FunctionControlResponse.MathPictureBox1.MathCommand
@@ -28,7 +28,7 @@ Public Class SimulatorTests
         drawPT1Loop(form)
         connectKernel(form)
         Dim command As String = Nothing
-        whileShown(Of SimulatorForm)(Sub() form.C1CommandSimulatorStart.PerformClick(),
+        Call New Ui().run(Of SimulatorForm)(Sub() form.C1CommandSimulatorStart.PerformClick(),
             Sub(sim)
                 Dim fc As FunctionControl = sim.FunctionControlResponse
                 waitFor(Function() fc.IsUpToDate)

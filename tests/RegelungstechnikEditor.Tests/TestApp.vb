@@ -93,39 +93,6 @@ Friend Module TestApp
         End With
     End Sub
 
-    ''' <summary>
-    ''' Runs start, which opens a modal form of type T, and runs body while that form is shown;
-    ''' then closes it. Message boxes shown before it are closed and their texts collected.
-    ''' </summary>
-    Friend Function whileShown(Of T As Form)(ByVal start As Action, ByVal body As Action(Of T)) As List(Of String)
-        Dim messages As New List(Of String)
-        Dim failure As Exception = Nothing
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub(s, e)
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                                       If TypeOf f Is T AndAlso f.Visible Then
-                                           timer.Stop()
-                                           Try
-                                               body(CType(f, T))
-                                           Catch ex As Exception
-                                               failure = ex
-                                           End Try
-                                           f.Close()
-                                           Return
-                                       ElseIf f.GetType().Name.Contains("MessageBox") AndAlso f.Visible Then
-                                           messages.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)) & f.Text)
-                                           f.Close()
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        start()
-        timer.Stop()
-        timer.Dispose()
-        If failure IsNot Nothing Then Throw New Exception("while shown", failure)
-        Return messages
-    End Function
-
     ''' <summary>Lets the form's timers run until done is True, at most for ten seconds.</summary>
     Friend Sub waitFor(ByVal done As Func(Of Boolean))
         Dim until As DateTime = DateTime.Now.AddSeconds(10)

@@ -1,0 +1,96 @@
+''' <summary>
+''' The Datei jobs of the main window, run through their commands with the file dialogs answered.
+''' </summary>
+Public Class FileJobTests
+
+    Private Function count(ByVal form As EditorForm) As Integer
+        Return form.RtEditorControl1.RTEditor.Document.PaintJobs.Count
+    End Function
+
+    Private Function dataFile(ByVal name As String) As String
+        Return IO.Path.Combine(Environment.CurrentDirectory, "data", name)
+    End Function
+
+    <Fact>
+    Public Sub NewDropsTheDiagram()
+        Dim form As EditorForm = newEditorForm()
+        place(form, form.C1CommandToolsElement, 200, 150)
+        form.C1CommandFileNew.PerformClick()
+        Assert.Equal(0, count(form))
+        Assert.Equal("Neuer Regelkreis", form.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAndOpenThroughTheirCommands()
+        Dim form As EditorForm = newEditorForm()
+        drawPT1Loop(form)
+        Dim ui As New Ui With {.FileName = dataFile("kreis")}
+        ui.run(Sub() form.C1CommandFileSave.PerformClick())
+        Assert.True(IO.File.Exists(dataFile("kreis.csd")))
+        Assert.EndsWith("kreis.csd]", form.Text)
+
+        form.C1CommandFileNew.PerformClick()
+        ui.FileName = dataFile("kreis.csd")
+        ui.run(Sub() form.C1CommandFileOpen.PerformClick())
+        Assert.Equal(10, count(form))
+        Assert.Empty(ui.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ImportAddsTheFileToTheDiagramAndExportCsdWritesTheSelection()
+        Dim form As EditorForm = newEditorForm()
+        place(form, form.C1CommandToolsElement, 200, 150)
+        place(form, form.C1CommandToolsSumPoint, 400, 150)
+        Dim ui As New Ui With {.FileName = dataFile("summe.csd")}
+        ui.run(Sub() form.C1CommandFileExportAsCSD.PerformClick())
+
+        form.C1CommandFileNew.PerformClick()
+        place(form, form.C1CommandToolsOutput, 100, 100)
+        ui.run(Sub() form.C1CommandFileImport.PerformClick())
+        Dim doc As GraphicDocument = form.RtEditorControl1.RTEditor.Document
+        doc.fireMouseUpEvent(doc, New MouseEventArgs(MouseButtons.Left, 0, 300, 300, 0))
+        Assert.Equal(2, count(form))
+        Assert.IsType(Of RTSumPoint)(doc.PaintJobs.PaintJobs(1))
+    End Sub
+
+    <Fact>
+    Public Sub ExportsWritePdfAndPng()
+        Dim form As EditorForm = newEditorForm()
+        drawPT1Loop(form)
+        Dim ui As New Ui With {.FileName = dataFile("kreis.pdf")}
+        ui.run(Sub() form.C1CommandFileExportAsPDF.PerformClick())
+        Dim pdf As String = IO.File.ReadAllText(dataFile("kreis.pdf"), Text.Encoding.ASCII)
+        Assert.StartsWith("%PDF-", pdf)
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(pdf, "/Type\s*/Page[^s]").Count)
+
+        ui.FileName = dataFile("kreis.png")
+        ui.run(Sub() form.C1CommandFileExportAsImage.PerformClick())
+        Using png As New Bitmap(dataFile("kreis.png"))
+            Assert.Equal(form.RtEditorControl1.RTEditor.Document.Size, png.Size)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QuitAsksToSaveAChangedDiagram()
+        Dim form As EditorForm = newEditorForm()
+        place(form, form.C1CommandToolsElement, 200, 150)
+        Dim ui As New Ui With {.Answer = "Cancel"}
+        Dim quit As Boolean = True
+        ui.run(Sub() quit = form.doQuit())
+        Assert.False(quit)
+        Assert.Single(ui.Messages)
+
+        ui.Answer = "No"
+        ui.run(Sub() quit = form.doQuit())
+        Assert.True(quit)
+        Assert.False(IO.File.Exists(dataFile("neu.csd")))
+
+        ui.Answer = "Yes"
+        ui.FileName = dataFile("neu.csd")
+        ui.run(Sub() quit = form.doQuit())
+        Assert.True(quit)
+        Assert.True(IO.File.Exists(dataFile("neu.csd")))
+        Assert.True(IO.File.Exists(IO.Path.Combine(Environment.CurrentDirectory, "init.xml")))
+    End Sub
+
+End Class
