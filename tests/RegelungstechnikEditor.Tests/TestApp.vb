@@ -46,10 +46,13 @@ Friend Module TestApp
     ''' A connection from a free connection point of one element to a free one of another, as the
     ''' editor builds it when the user draws it: an RTPathElement of two path points.
     ''' </summary>
-    Friend Function connect(ByVal doc As GraphicDocument, ByVal source As GraphicElement2, ByVal target As GraphicElement2) As RTPathElement
+    Friend Function connect(ByVal form As EditorForm, ByVal source As GraphicElement2, ByVal target As GraphicElement2) As RTPathElement
+        Dim ctl As RTEditorControl = form.RtEditorControl1
+        Dim doc As GraphicDocument = ctl.RTEditor.Document
         Dim path As New RTPathElement(doc, 1, ArrowType.SINGLE_ARROW)
-        path.GraphicElements.Add(New RTRoundPathPoint(doc))
-        path.GraphicElements.Add(New RTRoundPathPoint(doc))
+        path.ContextMenu = ctl.C1ContextMenuPath
+        path.GraphicElements.Add(New RTRoundPathPoint(doc) With {.ContextMenu = ctl.C1ContextMenuPathPoint})
+        path.GraphicElements.Add(New RTRoundPathPoint(doc) With {.ContextMenu = ctl.C1ContextMenuPathPoint})
         doc.PaintJobs.Add(path)
         path.StartPathPoint.ConnectTo(freePoint(source))
         path.EndPathPoint.ConnectTo(freePoint(target))
@@ -75,11 +78,11 @@ Friend Module TestApp
         Dim branch As RTBranchPoint = place(form, form.C1CommandToolsBranchPoint, 450, 100)
         Dim output As RTOutput = place(form, form.C1CommandToolsOutput, 550, 100)
         block.PropertyListEntryType.Value = "PT1"
-        connect(doc, input, sum)
-        connect(doc, sum, block)
-        connect(doc, block, branch)
-        connect(doc, branch, output)
-        Dim feedback As RTPathElement = connect(doc, branch, sum)
+        connect(form, input, sum)
+        connect(form, sum, block)
+        connect(form, block, branch)
+        connect(form, branch, output)
+        Dim feedback As RTPathElement = connect(form, branch, sum)
         feedback.PropertyListEntryPathSumming.Value = "Negativ"
         feedback.PropertyBooleanEntryFeedbackPath.Value = True
         Return block
