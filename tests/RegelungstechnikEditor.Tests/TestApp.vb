@@ -54,16 +54,19 @@ Friend Module TestApp
         path.GraphicElements.Add(New RTRoundPathPoint(doc) With {.ContextMenu = ctl.C1ContextMenuPathPoint})
         path.GraphicElements.Add(New RTRoundPathPoint(doc) With {.ContextMenu = ctl.C1ContextMenuPathPoint})
         doc.PaintJobs.Add(path)
-        path.StartPathPoint.ConnectTo(freePoint(source))
-        path.EndPathPoint.ConnectTo(freePoint(target))
+        path.StartPathPoint.ConnectTo(freePoint(source, target))
+        path.EndPathPoint.ConnectTo(freePoint(target, source))
         Return path
     End Function
 
-    Private Function freePoint(ByVal ge As GraphicElement2) As ConnectionPoint
-        For Each cp As ConnectionPoint In ge.ConnectionPoints
-            If cp.Connections.Count = 0 Then Return cp
-        Next
-        Return Nothing
+    ''' <summary>The free connection point of ge nearest to the other element, as a user picks it.</summary>
+    Private Function freePoint(ByVal ge As GraphicElement2, ByVal other As GraphicElement) As ConnectionPoint
+        Dim aim As New Point(other.X + other.Width \ 2, other.Y + other.Height \ 2)
+        Return ge.ConnectionPoints.Cast(Of ConnectionPoint)().Where(Function(cp) cp.Connections.Count = 0).OrderBy(
+            Function(cp)
+                Dim p As Point = cp.PointToDocument(New Point(0, 0))
+                Return (p.X - aim.X) ^ 2 + (p.Y - aim.Y) ^ 2
+            End Function).First()
     End Function
 
     ''' <summary>
