@@ -45,6 +45,11 @@ Public Class SimulatorProgressForm
     Friend _reachedStep As Integer = 0
 
     Friend Sub updateProgress()
+        ' The calculation thread sets the steps; the bar is updated on the thread that shows it.
+        If InvokeRequired Then
+            Invoke(New MethodInvoker(AddressOf updateProgress))
+            Return
+        End If
         ' Percent of steps reached, e.g. step 3 of 4 gives 75. It is clamped to 0..100 because
         ' ProgressBar.Value throws outside its range. Steps must not be 0: the division then
         ' yields infinity or NaN, which CInt cannot convert.
@@ -103,6 +108,10 @@ Public Class SimulatorProgressForm
     ''' Each setter refreshes the bar, so one call updates both the label and the progress.
     ''' </summary>
     Public Sub display(ByVal text As String, ByVal newReachedStep As Integer)
+        If InvokeRequired Then
+            Invoke(New Action(Of String, Integer)(AddressOf display), text, newReachedStep)
+            Return
+        End If
         Description = text
         ReachedStep = newReachedStep
     End Sub

@@ -66,7 +66,7 @@ Namespace C1.C1PrintDocument
 
   Public Class C1PrintDocument
     Private _pages As New List(Of List(Of Action(Of Graphics)))()
-    Private Shared _measure As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+    Private Shared _measure As Graphics = measureGraphics()
 
     Public Property PageSettings As PageSettings
     Public Property DefaultUnit As UnitTypeEnum
@@ -164,23 +164,30 @@ Namespace C1.C1PrintDocument
       Return f
     End Function
 
-    Private Shared Sub toDocumentUnits(ByVal g As Graphics)
-      g.PageUnit = GraphicsUnit.Inch
-      g.PageScale = 0.01F
-    End Sub
+    Private Shared Function measureGraphics() As Graphics
+      Return Graphics.FromImage(New Bitmap(1, 1))
+    End Function
+
+    ''' <summary>The font sized in document units, so it scales with the page like everything else.</summary>
+    Private Shared Function documentFont(ByVal font As Font) As Font
+      Return New Font(font.FontFamily, font.SizeInPoints * 100.0F / 72.0F, font.Style, GraphicsUnit.Pixel)
+    End Function
 
     ''' <summary>The size of a text in document units; a width above zero wraps the text.</summary>
     Public Function MeasureDirectText(ByVal text As String, ByVal width As Double, ByVal font As Font) As SizeF
-      SyncLock _measure
-        toDocumentUnits(_measure)
-        If width > 0 Then Return _measure.MeasureString(text, font, CInt(width))
-        Return _measure.MeasureString(text, font)
-      End SyncLock
+      Dim size As SizeF
+      Using f As Font = documentFont(font)
+        SyncLock _measure
+          If width > 0 Then size = _measure.MeasureString(text, f, CInt(width)) Else size = _measure.MeasureString(text, f)
+        End SyncLock
+      End Using
+      ' Rounded up, so that a text rendered into a box of the measured width is not wrapped.
+      Return New SizeF(CSng(Math.Ceiling(size.Width) + 1), CSng(Math.Ceiling(size.Height)))
     End Function
 
     ''' <summary>A text in a box width wide from x, y, aligned in that box; its height follows the text.</summary>
     Public Sub RenderDirectText(ByVal x As Double, ByVal y As Double, ByVal text As String, ByVal width As Double, ByVal font As Font, ByVal color As Color, ByVal align As AlignHorzEnum)
-      Dim f As Font = CType(font.Clone(), Font)
+      Dim f As Font = documentFont(font)
       record(Sub(g)
                Using b As New SolidBrush(color), sf As StringFormat = makeFormat(align)
                  If width > 0 Then
@@ -227,17 +234,28 @@ Namespace C1.C1PrintDocument
       RenderDirectImage(left, top, img, w, h, CType(Nothing, C1DocStyle))
     End Sub
 
+    ''' <summary>The paper's size in document units, turned when the page is landscape.</summary>
+    Public ReadOnly Property PaperSize() As Size
+      Get
+        Dim ps As PaperSize = PageSettings.PaperSize
+        If PageSettings.Landscape Then Return New Size(ps.Height, ps.Width)
+        Return New Size(ps.Width, ps.Height)
+      End Get
+    End Property
+
     ''' <summary>
-    ''' Draws one page on g, whose origin is the paper's top left in document units. What lies
-    ''' outside the margins is not drawn.
+    ''' Draws one page on g with the paper's top left at its origin. What lies outside the margins
+    ''' is not drawn.
     ''' </summary>
-    Public Sub drawPage(ByVal index As Integer, ByVal g As Graphics, ByVal offsetX As Single, ByVal offsetY As Single)
-      toDocumentUnits(g)
-      g.SmoothingMode = SmoothingMode.AntiAlias
+    Private Sub drawPage(ByVal index As Integer, ByVal g As Graphics)
       Dim m As Margins = PageSettings.Margins
-      Dim ps As Rectangle = PageSettings.Bounds
-      g.TranslateTransform(m.Left - offsetX, m.Top - offsetY)
-      g.SetClip(New RectangleF(0, 0, ps.Width - m.Left - m.Right, ps.Height - m.Top - m.Bottom))
+      Dim paper As Size = PaperSize
+      g.PageUnit = GraphicsUnit.Pixel
+      g.SmoothingMode = SmoothingMode.AntiAlias
+      g.ResetTransform()
+      g.ScaleTransform(g.DpiX / 100.0F, g.DpiY / 100.0F)
+      g.TranslateTransform(m.Left, m.Top)
+      g.SetClip(New RectangleF(0, 0, paper.Width - m.Left - m.Right, paper.Height - m.Top - m.Bottom))
       For Each op As Action(Of Graphics) In _pages(index)
         op(g)
       Next
@@ -253,7 +271,14 @@ Namespace C1.C1PrintDocument
       Dim index As Integer = 0
       AddHandler pd.BeginPrint, Sub(s, e) index = 0
       AddHandler pd.PrintPage, Sub(s, e)
-                                 If index < _pages.Count Then drawPage(index, e.Graphics, e.PageSettings.HardMarginX, e.PageSettings.HardMarginY)
+                                 ' Each page goes to the printer as a picture of the paper, in hundredths of an inch
+                                 ' from the printable area's corner.
+                                 If index < _pages.Count Then
+                                   Using bmp As Bitmap = PageAsBitmap(index + 1, 150)
+                                     e.Graphics.PageUnit = GraphicsUnit.Display
+                                     e.Graphics.DrawImage(bmp, New RectangleF(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY, PaperSize.Width, PaperSize.Height))
+                                   End Using
+                                 End If
                                  index += 1
                                  e.HasMorePages = index < _pages.Count
                                End Sub
@@ -274,24 +299,24 @@ Namespace C1.C1PrintDocument
 
     ''' <summary>A picture of page pageNum (from 1) at the given resolution, white where nothing is drawn.</summary>
     Public Function PageAsBitmap(ByVal pageNum As Integer, ByVal dpi As Integer) As Bitmap
-      Dim ps As Rectangle = PageSettings.Bounds
-      Dim bmp As New Bitmap(Math.Max(1, CInt(ps.Width * dpi / 100.0)), Math.Max(1, CInt(ps.Height * dpi / 100.0)))
+      Dim paper As Size = PaperSize
+      Dim bmp As New Bitmap(Math.Max(1, CInt(paper.Width * dpi / 100.0)), Math.Max(1, CInt(paper.Height * dpi / 100.0)))
       bmp.SetResolution(dpi, dpi)
       Using g As Graphics = Graphics.FromImage(bmp)
         g.Clear(Color.White)
-        drawPage(pageNum - 1, g, 0, 0)
+        drawPage(pageNum - 1, g)
       End Using
       Return bmp
     End Function
 
     ''' <summary>Writes every page into a PDF file, each page as a picture of the paper's size.</summary>
     Public Sub ExportToPDF(ByVal fileName As String, ByVal showOptions As Boolean)
-      Dim ps As Rectangle = PageSettings.Bounds
+      Dim paper As Size = PaperSize
       Using pdf As New PdfSharp.Pdf.PdfDocument()
         For i As Integer = 0 To _pages.Count - 1
           Dim page As PdfSharp.Pdf.PdfPage = pdf.AddPage()
-          page.Width = PdfSharp.Drawing.XUnit.FromPoint(ps.Width * 0.72)
-          page.Height = PdfSharp.Drawing.XUnit.FromPoint(ps.Height * 0.72)
+          page.Width = PdfSharp.Drawing.XUnit.FromPoint(paper.Width * 0.72)
+          page.Height = PdfSharp.Drawing.XUnit.FromPoint(paper.Height * 0.72)
           Using bmp As Bitmap = PageAsBitmap(i + 1, 200), ms As New MemoryStream()
             bmp.Save(ms, Imaging.ImageFormat.Png)
             ms.Position = 0
