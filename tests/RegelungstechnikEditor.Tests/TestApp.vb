@@ -109,4 +109,32 @@ Friend Module TestApp
         Assert.True(done())
     End Sub
 
+    ''' <summary>Raises a control's protected event method, as the user's focus or click does.</summary>
+    Friend Sub raise(ByVal ctrl As Control, ByVal method As String)
+        GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' Draws the PT1 loop, sets the kernel up, starts the simulation from the main window and runs
+    ''' body while the simulator window is open.
+    ''' </summary>
+    Friend Function simulate(ByVal body As Action(Of SimulatorForm)) As EditorForm
+        Dim form As EditorForm = newEditorForm()
+        drawPT1Loop(form)
+        connectKernel(form)
+        Call New Ui().run(Of SimulatorForm)(Sub() form.C1CommandSimulatorStart.PerformClick(), body)
+        Return form
+    End Function
+
+    ''' <summary>Waits until the picture box of a plot shows a command that holds the text.</summary>
+    Friend Function plotted(ByVal box As RTMathPictureBox, ByVal text As String) As String
+        Dim until As DateTime = DateTime.Now.AddSeconds(10)
+        While Not (box.MathCommand IsNot Nothing AndAlso box.MathCommand.Contains(text)) AndAlso DateTime.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Assert.True(box.MathCommand IsNot Nothing AndAlso box.MathCommand.Contains(text), "plot command without " & text & ": " & box.MathCommand)
+        Return box.MathCommand
+    End Function
+
 End Module
