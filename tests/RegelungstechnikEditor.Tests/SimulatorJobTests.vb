@@ -153,4 +153,70 @@ Public Class SimulatorJobTests
         Assert.Equal(3, commands.Count)
     End Sub
 
+    <Fact>
+    Public Sub TuningABlockParameterSendsTheNewValue()
+        Dim command As String = Nothing
+        Dim shown As Boolean = False
+        simulate(Sub(sim)
+                     plotted(sim.FunctionControlResponse.MathPictureBox1, "Plot[")
+                     Dim block As RTElement = sim.RTEditor.RTEditor.Document.PaintJobs.PaintJobs.OfType(Of RTElement)().Single()
+                     sim.RtPreviewControl1.SelectedElement = block
+                     shown = block.RtPropertyVariableNumericValueKP.FindForm() Is sim
+                     block.RtPropertyVariableNumericValueKP.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "3"})
+                     command = plotted(sim.FunctionControlResponse.MathPictureBox1, "-> 3.0")
+                 End Sub)
+        Assert.True(shown)
+    End Sub
+
+    <Fact>
+    Public Sub ReportShowsThePagesAndExportsThem()
+        Dim pages As Integer = 0
+        Dim pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "report-" & Guid.NewGuid().ToString("N") & ".pdf")
+        simulate(Sub(sim)
+                     plotted(sim.FunctionControlResponse.MathPictureBox1, "Plot[")
+                     Dim ui As New Ui With {.FileName = pdf}
+                     ui.onShown(Of ReportForm)(
+                         Sub(report)
+                             pages = report.Document.PageCount
+                             Call New Ui With {.FileName = pdf}.run(Sub() report.ButtonPDF.PerformClick())
+                             Call New Ui().run(Of ReportPageSetupForm)(Sub() report.ButtonPageSetup.PerformClick(),
+                                 Sub(setup)
+                                     setup.PageSetupControl1.HorizontalPageCount = 2
+                                     setup.btnOK.PerformClick()
+                                 End Sub)
+                             Assert.Equal(2, sim._horizontalPageCount)
+                         End Sub)
+                     ui.run(Sub() sim.FunctionControlResponse.C1CommandReport.PerformClick())
+                 End Sub)
+        ' The diagram's page, then Antwort, Ortskurve, Bode-Diagramm, Wurzelortskurve, Formeln.
+        Assert.Equal(6, pages)
+        Assert.StartsWith("%PDF-", IO.File.ReadAllText(pdf, Text.Encoding.ASCII))
+    End Sub
+
+    <Fact>
+    Public Sub PlotSavedAsPngAndStateKeptInTheFile()
+        Dim png As String = IO.Path.Combine(IO.Path.GetTempPath(), "plot-" & Guid.NewGuid().ToString("N") & ".png")
+        Dim form As EditorForm = simulate(
+            Sub(sim)
+                Dim fc As FunctionControl = sim.FunctionControlResponse
+                plotted(fc.MathPictureBox1, "Plot[")
+                fc.TextBoxMaxX.Text = "20"
+                raise(fc.TextBoxMaxX, "OnLostFocus")
+                plotted(fc.MathPictureBox1, "{t,0,20}")
+                Call New Ui With {.FileName = png}.run(Sub() fc.C1CommandSaveAsImage.PerformClick())
+            End Sub)
+        Using img As New Bitmap(png)
+            Assert.True(img.Width > 0)
+        End Using
+        Dim ctl As RTEditorControl = form.RtEditorControl1
+        Assert.Equal(20.0, ctl.SimulatorGeometry.responseToX)
+        Dim file As String = IO.Path.Combine(Environment.CurrentDirectory, "data", "sim.csd")
+        Call New Ui With {.FileName = file}.run(Sub() form.C1CommandFileSaveAs.PerformClick())
+        form.C1CommandFileNew.PerformClick()
+        Assert.Equal(100.0, ctl.SimulatorGeometry.responseToX)
+        Call New Ui With {.FileName = file}.run(Sub() form.C1CommandFileOpen.PerformClick())
+        Assert.Equal(20.0, ctl.SimulatorGeometry.responseToX)
+        Assert.True(ctl.Equations.isValid)
+    End Sub
+
 End Class
