@@ -134,9 +134,12 @@ Public Class SimulatorJobTests
             Sub(sim)
                 Dim fc As FunctionControl = sim.FunctionControlResponse
                 plotted(fc.MathPictureBox1, "Plot[")
+                Dim nyquist As String = sim.FunctionControlNyquist.MathPictureBox1.MathCommand
                 fc.TextBoxMaxX.Text = "20"
                 raise(fc.TextBoxMaxX, "OnLostFocus")
                 commands.Add(plotted(fc.MathPictureBox1, "{t,0,20}"))
+                ' A range change re-plots its own tab only.
+                Assert.Equal(nyquist, sim.FunctionControlNyquist.MathPictureBox1.MathCommand)
                 fc.C1CommandDisplayResolution0.PerformClick()
                 fc.C1CommandRefresh.PerformClick()
                 commands.Add(plotted(fc.MathPictureBox1, "PlotPoints->" & CInt(fc.Width / 100 + 1) & ","))
