@@ -70,12 +70,14 @@ Public Class SimulatorJobTests
                      Dim fc As FunctionControl = sim.FunctionControlResponse
                      plotted(fc.MathPictureBox1, "Plot[")
                      sim.C1CommandQuasiInputFunction.PerformClick()
+                     plotted(fc.MathPictureBox1, "RGBColor[0,0,1]")
                      ' The menu is built when it opens.
                      fc.C1CommandDisplayMode.OnPopup()
                      items = fc.C1CommandDisplayMode.CommandLinks.Select(Function(l) l.Command.Text).ToArray()
                      Dim disturbance As C1.Win.C1Command.C1Command = fc.C1CommandDisplayMode.CommandLinks.Last().Command
                      disturbance.PerformClick()
-                     command = plotted(fc.MathPictureBox1, "RGBColor[0,0,1]")
+                     command = plotted(fc.MathPictureBox1, "RGBColor[1,0,0]")
+                     Assert.Equal("input0", sim._displayResponseFunction)
                  End Sub)
         Assert.Equal(4, items.Length)
         Assert.Contains(items, Function(t) t.Contains("input0"))
