@@ -1,5 +1,3 @@
-Imports GraphicEditorLibIII
-
 ''' <summary>
 ''' Pane of the "Formeln" tab: shows the formula categories that SimulatorForm.createFormulaProperties
 ''' builds, and hands them to the simulator state as SimulatorGeomFormulaEntry items.

@@ -1,4 +1,3 @@
-Imports GraphicEditorLibIII
 Imports Wolfram.NETLink
 
 ''' <summary>

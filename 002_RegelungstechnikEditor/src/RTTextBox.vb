@@ -1,5 +1,3 @@
-Imports GraphicEditorLibIII
-
 ''' <summary>
 ''' A free text on the diagram: a framed box with the text written inside, with eight resize
 ''' handles. The text is edited in the "Text" property.

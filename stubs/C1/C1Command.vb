@@ -122,19 +122,23 @@ Namespace C1.Win.C1Command
     End Sub
 
     ''' <summary>
-    ''' Makes an item that shows this command and runs it when clicked. The item follows every later
-    ''' change of the command's state.
+    ''' Makes an item that shows this command and runs it when clicked.
     ''' </summary>
     Friend Overridable Function createItem(ByVal onToolBar As Boolean) As ToolStripItem
       Dim item As ToolStripItem
       If onToolBar Then item = New ToolStripButton() Else item = New ToolStripMenuItem()
-      applyTo(item, onToolBar)
+      follow(item, onToolBar)
       AddHandler item.Click, Sub(s, e) PerformClick()
+      Return item
+    End Function
+
+    ''' <summary>The item shows the command's state now and after every later change.</summary>
+    Friend Sub follow(ByVal item As ToolStripItem, ByVal onToolBar As Boolean)
+      applyTo(item, onToolBar)
       Dim refresh As EventHandler = Sub(s, e) applyTo(item, onToolBar)
       AddHandler StateChanged, refresh
       AddHandler item.Disposed, Sub(s, e) RemoveHandler StateChanged, refresh
-      Return item
-    End Function
+    End Sub
   End Class
 
   ''' <summary>A command that opens a list of links: a submenu, or a drop-down button on a toolbar.</summary>
@@ -156,25 +160,23 @@ Namespace C1.Win.C1Command
       RaiseEvent Popup(Me, EventArgs.Empty)
     End Sub
 
-    ''' <summary>The drop-down is filled from CommandLinks each time it opens, after Popup ran.</summary>
+    ''' <summary>
+    ''' The drop-down is filled from CommandLinks when they change and each time it opens, after
+    ''' Popup ran.
+    ''' </summary>
     Friend Overrides Function createItem(ByVal onToolBar As Boolean) As ToolStripItem
       Dim item As ToolStripDropDownItem
       If onToolBar Then item = New ToolStripDropDownButton() Else item = New ToolStripMenuItem()
-      applyTo(item, onToolBar)
+      follow(item, onToolBar)
       If Font IsNot Nothing Then item.DropDown.Font = Font
-      C1CommandLinks.fill(item.DropDownItems, _links, False)
+      Dim refill As EventHandler = Sub(s, e) C1CommandLinks.fill(item.DropDownItems, _links, False)
+      refill(Me, EventArgs.Empty)
       AddHandler item.DropDownOpening, Sub(s, e)
                                          OnPopup()
-                                         C1CommandLinks.fill(item.DropDownItems, _links, False)
+                                         refill(s, e)
                                        End Sub
-      Dim refresh As EventHandler = Sub(s, e) applyTo(item, onToolBar)
-      Dim refill As EventHandler = Sub(s, e) C1CommandLinks.fill(item.DropDownItems, _links, False)
-      AddHandler StateChanged, refresh
       AddHandler _links.Changed, refill
-      AddHandler item.Disposed, Sub(s, e)
-                                  RemoveHandler StateChanged, refresh
-                                  RemoveHandler _links.Changed, refill
-                                End Sub
+      AddHandler item.Disposed, Sub(s, e) RemoveHandler _links.Changed, refill
       Return item
     End Function
   End Class
