@@ -198,11 +198,13 @@ Public Class GraphicDocument
         Me.SetStyle(ControlStyles.DoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint, True)
 
         ' A zero-size child control that follows the mouse. setMousePuk moves it and asks the
-        ' editor to scroll it into view, so the view scrolls with the cursor. Its KeyPress handler
-        ' carries the document's Escape and delete keys.
+        ' editor to scroll it into view, so the view scrolls with the cursor. It is hidden, as Mono
+        ' makes it one pixel large and it would catch the next press under the cursor; the
+        ' document's KeyPress handler carries the Escape and delete keys.
         Me._mousePuk = New System.Windows.Forms.Control
         With Me._mousePuk
             .Size = New System.Drawing.Size(0, 0)
+            .Visible = False
         End With
         Me.Controls.Add(Me._mousePuk)
 
@@ -236,27 +238,7 @@ Public Class GraphicDocument
         Me.Editor.ScrollControlIntoView(Me._mousePuk)
     End Sub
 
-    ''' <summary>
-    ''' Under Mono a child control is at least one pixel large, so the puk under the cursor takes
-    ''' the mouse; its mouse events are handed to the document at the same point.
-    ''' </summary>
-    Private Sub _mousePuk_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseDown
-        Me.OnMouseDown(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
-    End Sub
-    Private Sub _mousePuk_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseMove
-        Me.OnMouseMove(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
-    End Sub
-    Private Sub _mousePuk_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _mousePuk.MouseUp
-        Me.OnMouseUp(New MouseEventArgs(e.Button, e.Clicks, e.X + _mousePuk.Left, e.Y + _mousePuk.Top, e.Delta))
-    End Sub
-    Private Sub _mousePuk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _mousePuk.Click
-        Me.OnClick(e)
-    End Sub
-    Private Sub _mousePuk_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles _mousePuk.DoubleClick
-        Me.OnDoubleClick(e)
-    End Sub
-
-    Private Sub _mousePuk_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _mousePuk.KeyPress
+    Private Sub _mousePuk_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _mousePuk.KeyPress, Me.KeyPress
         If e.Handled = True Then Exit Sub
 
         Dim cESC As Char = Microsoft.VisualBasic.ChrW(27)

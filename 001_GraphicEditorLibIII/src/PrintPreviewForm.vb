@@ -59,6 +59,7 @@ Public Class PrintPreviewForm
             Else
                 PrintPreviewControl1.Document = Value.createPrintDocument()
             End If
+            PrintPreviewControl1.InvalidatePreview()
             PrintPreviewControl1.StartPage = 0
             showPageNumber()
         End Set

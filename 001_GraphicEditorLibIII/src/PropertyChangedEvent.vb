@@ -1,6 +1,6 @@
 ''' <summary>
-''' An edit in a property row: the row fills in newValue; a handler refuses the edit by clearing
-''' success and may put the value to show into newValue.
+''' An edit in a property row: the row fills in newValue; a handler may put the value to show into
+''' newValue, and refuses the edit by clearing success.
 ''' </summary>
 Public Class PropertyChangedEvent
     Inherits System.EventArgs

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Base row of the property list: a description label on the left and a value panel that the
-''' subclasses fill in initializeValueComponents. Edits are reported through PropertyChanged; a
-''' handler that refuses one clears e.success, and the row then shows e.newValue again.
+''' subclasses fill in initializeValueComponents. Edits are reported through PropertyChanged; when
+''' a handler puts another value into e.newValue, or refuses the edit by clearing e.success, the
+''' row then shows e.newValue.
 ''' </summary>
 Public Class PropertyEntryControl
     Inherits System.Windows.Forms.UserControl
@@ -104,8 +105,9 @@ Public Class PropertyEntryControl
     End Sub
 
     Public Sub firePropertyChangedEvent(ByVal e As PropertyChangedEvent)
+        Dim proposed As Object = e.newValue
         RaiseEvent PropertyChanged(Me, e)
-        If Not e.success Then Me.Value = e.newValue
+        If Not e.success OrElse Not Object.Equals(proposed, e.newValue) Then Me.Value = e.newValue
     End Sub
 
 End Class

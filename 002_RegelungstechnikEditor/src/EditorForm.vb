@@ -78,6 +78,14 @@ Partial Public Class EditorForm
         Me.Size = props.getPropertySize("APP_WINDOW_SIZE")
     End Sub
 
+    ''' <summary>
+    ''' Mono scales the form by AutoScaleBaseSize when it loads, so the saved size is set again
+    ''' after that.
+    ''' </summary>
+    Private Sub EditorForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Size = props.getPropertySize("APP_WINDOW_SIZE")
+    End Sub
+
     Public Sub writeProperties()
         props.setPropertyPoint("APP_WINDOW_LOCATION", Me.Location)
         props.setPropertySize("APP_WINDOW_SIZE", Me.Size)
@@ -347,9 +355,9 @@ Partial Public Class EditorForm
 
     Private Sub EditorForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Me.Hide()
-        ' Ends the whole message loop, so any other open form, such as the startup shield, closes
-        ' with it.
-        Application.Exit()
+        ' Ends the message loop and disposes every other open form, such as the startup shield,
+        ' without asking this form's Closing again.
+        Application.ExitThread()
     End Sub
 #End Region
 

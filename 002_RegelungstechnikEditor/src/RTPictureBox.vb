@@ -408,9 +408,9 @@ Public Class RTPictureBox
         ' Nothing.
         If (inp.Length = 0) Then Return Nothing
 
-        ' The string holds the PNG bytes mapped one-to-one through Encoding.Default. It must be
+        ' The string holds the PNG bytes mapped one-to-one through code page 1252. It must be
         ' decoded with the same encoding that convertImageToString used.
-        Dim b() As Byte = System.Text.Encoding.Default.GetBytes(inp)
+        Dim b() As Byte = System.Text.Encoding.GetEncoding(1252).GetBytes(inp)
         Dim buf As New System.IO.MemoryStream(b)
         Dim img As Image = Image.FromStream(buf)
         Return img
@@ -422,7 +422,7 @@ Public Class RTPictureBox
         Dim buff As New System.IO.MemoryStream(10000)
         img.Save(buff, System.Drawing.Imaging.ImageFormat.Png)
         Dim bytearray() As Byte = buff.GetBuffer()
-        Return System.Text.Encoding.Default.GetString(bytearray)
+        Return System.Text.Encoding.GetEncoding(1252).GetString(bytearray)
 
     End Function
 

@@ -28,6 +28,8 @@ Public Class RTTextBox
         TextColor = Color.Black
         Size = New Size(120, 40)
         Resizable = True
+        ' createProperties ran in the base constructor, before _text got its initial value.
+        _entryText.Value = _text
     End Sub
 
     ''' <summary>

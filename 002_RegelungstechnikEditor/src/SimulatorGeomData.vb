@@ -542,7 +542,7 @@ Public Class SimulatorGeomData
     ''' </summary>
     Public Function convertStringToImage(ByVal inp As String) As System.Drawing.Image
         If inp.Length = 0 Then Return Nothing
-        Dim bytes As Byte() = System.Text.Encoding.Default.GetBytes(inp)
+        Dim bytes As Byte() = System.Text.Encoding.GetEncoding(1252).GetBytes(inp)
         ' The stream is not closed here, because an image made by Image.FromStream needs its
         ' stream for as long as the image lives.
         Dim memStream As System.IO.MemoryStream = New System.IO.MemoryStream(bytes)
@@ -553,7 +553,7 @@ Public Class SimulatorGeomData
     End Function
 
     ''' <summary>
-    ''' Saves the image as PNG bytes and turns them into text with Encoding.Default, so
+    ''' Saves the image as PNG bytes and turns them into text with code page 1252, so
     ''' convertStringToImage must decode with that same encoding. Nothing gives "", which reads back
     ''' as no image.
     ''' </summary>
@@ -565,7 +565,7 @@ Public Class SimulatorGeomData
         Dim bytes As Byte()
         bytes = memStream.GetBuffer()
         Dim res As String
-        res = System.Text.Encoding.Default.GetString(bytes)
+        res = System.Text.Encoding.GetEncoding(1252).GetString(bytes)
         Return res
     End Function
 

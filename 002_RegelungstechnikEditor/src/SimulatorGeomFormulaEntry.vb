@@ -14,7 +14,7 @@ Public Class SimulatorGeomFormulaEntry
             Return Nothing
         End If
 
-        Dim serialized As Byte() = Encoding.Default.GetBytes(inp)
+        Dim serialized As Byte() = Encoding.GetEncoding(1252).GetBytes(inp)
 
         Dim mstream As New MemoryStream(serialized)
         Dim img As Image = Image.FromStream(mstream)
@@ -27,7 +27,7 @@ Public Class SimulatorGeomFormulaEntry
         Dim mstream As New MemoryStream(10000)
         img.Save(mstream, System.Drawing.Imaging.ImageFormat.Png)
         Dim serialized As Byte() = mstream.GetBuffer()
-        Return Encoding.Default.GetString(serialized)
+        Return Encoding.GetEncoding(1252).GetString(serialized)
     End Function
 
 

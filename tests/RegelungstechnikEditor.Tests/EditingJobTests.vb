@@ -32,9 +32,12 @@ Public Class EditingJobTests
         Assert.Equal(New Point(before.X + 50, before.Y + 30), block.Location)
         Assert.True(doc.Dirty)
 
+        ' A double-click with the X server's pointer, after a click elsewhere on the canvas.
+        form.Show()
         Dim orientation As RTOrientation = block.Orientation
         m = midOf(block)
-        doc.fireMouseDoubleClickEvent(doc, at(m.X, m.Y))
+        xclick(doc, New Point(m.X, 400), 1)
+        xclick(doc, m, 2)
         Assert.NotEqual(orientation, block.Orientation)
     End Sub
 

@@ -91,6 +91,17 @@ Public Class FileJobTests
         Assert.True(quit)
         Assert.True(IO.File.Exists(dataFile("neu.csd")))
         Assert.True(IO.File.Exists(IO.Path.Combine(Environment.CurrentDirectory, "init.xml")))
+
+        ' Closing the window asks once, and "No" quits without saving.
+        form.Show()
+        place(form, form.C1CommandToolsSumPoint, 300, 150)
+        Dim saved As Byte() = IO.File.ReadAllBytes(dataFile("neu.csd"))
+        ui.Answer = "No"
+        ui.Messages.Clear()
+        ui.run(Sub() form.Close())
+        Application.DoEvents()
+        Assert.Single(ui.Messages)
+        Assert.Equal(saved, IO.File.ReadAllBytes(dataFile("neu.csd")))
     End Sub
 
 End Class

@@ -21,6 +21,7 @@ Public Class MainWindowTests
         form.Size = New Size(800, 600)
         Assert.True(form.doQuit())
         Dim again As New EditorForm()
+        again.Show()
         Assert.Equal(New Point(40, 30), again.Location)
         Assert.Equal(New Size(800, 600), again.Size)
     End Sub

@@ -21,8 +21,11 @@ Public Class PrintJobTests
                         setup.btnOK.PerformClick()
                     End Sub)
                 pages.Add(preview.Document.PageCount)
+                preview.PrintPreviewControl1.Refresh()
+                preview.ButtonNext.PerformClick()
+                pages.Add(preview.PrintPreviewControl1.StartPage + 1)
             End Sub)
-        Assert.Equal(New Integer() {1, 2}, pages.ToArray())
+        Assert.Equal(New Integer() {1, 2, 2}, pages.ToArray())
         Assert.Equal(2 * width, doc.Width)
         Assert.True(doc.Dirty)
     End Sub

@@ -30,6 +30,11 @@ Public Class SimulationTests
         Dim block As RTElement = drawPT1Loop(form)
         block.PropertyVariableNumericValueKP.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "2"})
         block.PropertyVariableNumericValueT1.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "0.5"})
+        ' Text the block cannot read is refused, and the row shows the value the block keeps.
+        Dim t1 As PropertyVariableNumericValueEntry = block.PropertyVariableNumericValueT1
+        t1.Value = "abc"
+        raise(t1.TextProperty, "OnLostFocus")
+        Assert.Equal("0.5", t1.Value)
         Dim eq As New TransformedEquations(ctl, Nothing)
         eq.setTransformationIDNumbers()
         ' The input w has no signal yet, so only the PT1 block (number 1) has values: Kp and T1.

@@ -162,6 +162,7 @@ Public Class SimulatorJobTests
     Public Sub TuningABlockParameterSendsTheNewValue()
         Dim command As String = Nothing
         Dim shown As Boolean = False
+        Dim wheeled As String = Nothing
         simulate(Sub(sim)
                      plotted(sim.FunctionControlResponse.MathPictureBox1, "Plot[")
                      Dim block As RTElement = sim.RTEditor.RTEditor.Document.PaintJobs.PaintJobs.OfType(Of RTElement)().Single()
@@ -169,8 +170,15 @@ Public Class SimulatorJobTests
                      shown = block.RtPropertyVariableNumericValueKP.FindForm() Is sim
                      block.RtPropertyVariableNumericValueKP.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = "3"})
                      command = plotted(sim.FunctionControlResponse.MathPictureBox1, "-> 3.0")
+                     ' Refused text shows the kept 3 again, and the wheel then turns it to 4.
+                     Dim kp As RTPropertyNumericVariableEntry = block.RtPropertyVariableNumericValueKP
+                     kp.TextProperty.Text = "abc"
+                     raise(kp.TextProperty, "OnLostFocus")
+                     kp.SliderProperty.Value = 1
+                     wheeled = kp.TextProperty.Text
                  End Sub)
         Assert.True(shown)
+        Assert.Equal("4", wheeled)
     End Sub
 
     <Fact>
@@ -221,6 +229,7 @@ Public Class SimulatorJobTests
         Assert.Equal(100.0, ctl.SimulatorGeometry.responseToX)
         Call New Ui With {.FileName = file}.run(Sub() form.C1CommandFileOpen.PerformClick())
         Assert.Equal(20.0, ctl.SimulatorGeometry.responseToX)
+        Assert.NotNull(ctl.SimulatorGeometry.responseImage)
         Assert.True(ctl.Equations.isValid)
     End Sub
 

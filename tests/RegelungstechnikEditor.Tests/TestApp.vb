@@ -109,6 +109,19 @@ Friend Module TestApp
         Assert.True(done())
     End Sub
 
+    ''' <summary>
+    ''' Clicks the X server's pointer (xdotool) clicks times at a point of a shown control, 200 ms
+    ''' apart, while the program takes each event as it comes.
+    ''' </summary>
+    Friend Sub xclick(ByVal ctrl As Control, ByVal pt As Point, ByVal clicks As Integer)
+        Dim s As Point = ctrl.PointToScreen(pt)
+        Dim x As Diagnostics.Process = Diagnostics.Process.Start("xdotool", String.Format("sleep 1 mousemove --sync {0} {1} click --repeat {2} --delay 200 1 sleep 1", s.X, s.Y, clicks))
+        While Not x.HasExited
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+    End Sub
+
     ''' <summary>Raises a control's protected event method, as the user's focus or click does.</summary>
     Friend Sub raise(ByVal ctrl As Control, ByVal method As String)
         GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, New Object() {EventArgs.Empty})
