@@ -99,6 +99,7 @@ Public Class FileJobTests
         ui.Answer = "No"
         ui.Messages.Clear()
         ui.run(Sub() form.Close())
+        ' Takes the quit message that closing the main window posts, so no later dialog sees it.
         Application.DoEvents()
         Assert.Single(ui.Messages)
         Assert.Equal(saved, IO.File.ReadAllBytes(dataFile("neu.csd")))
