@@ -112,7 +112,7 @@ Public Class ConnectionArrayList
 		RaiseEvent RemoveElement(Me, obj)
 	End Sub
 	Public Overridable Sub RemoveRange(ByVal index As Integer, ByVal count As Integer)
-		Dim c As ArrayList = _array.GetRange(index, count)
+		Dim c As New ArrayList(_array.GetRange(index, count))
 		_array.RemoveRange(index, count)
 		RaiseEvent RemoveRangeElements(Me, c)
 	End Sub
