@@ -58,7 +58,9 @@ Public Class RoundSelectionPoint
             pColor = Me.ForeColor
 
         End If
-        g.fillEllipse(New SolidBrush(pColor), 0, 0, Me.Width, Me.Height)
+        Using brush As New SolidBrush(pColor)
+            g.fillEllipse(brush, 0, 0, Me.Width, Me.Height)
+        End Using
     End Sub
 
     ''' <summary>
@@ -129,7 +131,9 @@ Public Class RoundPathPoint
             pColor = Me.ForeColor
 
         End If
-        g.fillEllipse(New SolidBrush(pColor), 0, 0, Me.Width, Me.Height)
+        Using brush As New SolidBrush(pColor)
+            g.fillEllipse(brush, 0, 0, Me.Width, Me.Height)
+        End Using
     End Sub
 
     Public Overrides Sub OnPrint(ByVal doc As C1PrintDocument, Optional ByVal offsetX As Integer = 0, Optional ByVal offsetY As Integer = 0)
@@ -206,7 +210,9 @@ Public Class RoundConnectionPoint
             pColor = Me.ForeColor
 
         End If
-        g.fillEllipse(New SolidBrush(pColor), 0, 0, Me.Width, Me.Height)
+        Using brush As New SolidBrush(pColor)
+            g.fillEllipse(brush, 0, 0, Me.Width, Me.Height)
+        End Using
     End Sub
 
 
