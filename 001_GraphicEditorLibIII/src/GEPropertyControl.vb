@@ -253,6 +253,7 @@ Public Class PropertySliderEntry
     End Property
 
     Private Sub _slider_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _slider.ValueChanged
+        _textProperty.Text = "" & _slider.Value
         Dim event_PropertyChangedEvent As New PropertyChangedEvent
         event_PropertyChangedEvent.newValue = _slider.Value
         firePropertyChangedEvent(event_PropertyChangedEvent)
