@@ -382,7 +382,9 @@ Public Class GraphicDocument
                     End If
                     pt = Me.pathUnderConstruction.PointToDocument(pt)
                     Dim ptClient As Point = Me.PointToClient(System.Windows.Forms.Control.MousePosition)
-                    .DrawLine(New Pen(System.Drawing.Color.Gray), pt, ptClient)
+                    Using linePen As New Pen(System.Drawing.Color.Gray)
+                        .DrawLine(linePen, pt, ptClient)
+                    End Using
                 End If
             End If
             ' PreviewRefresh is raised on every paint, including drawOn calls.
@@ -557,9 +559,11 @@ Public Class GraphicDocument
             Dim pp As PathPoint
             If Me.addPathPointToEndOfPath = True Then
                 Me.addNewPathPointAtEndToPathUnderConstruction(e.X, e.Y)
+                If Me.pathUnderConstruction Is Nothing Then Exit Sub
                 pp = Me.pathUnderConstruction.EndPathPoint
             Else
                 Me.addNewPathPointAtBeginningToPathUnderConstruction(e.X, e.Y)
+                If Me.pathUnderConstruction Is Nothing Then Exit Sub
                 pp = Me.pathUnderConstruction.StartPathPoint
             End If
             Dim ptLocal As Point = pp.PointFromDocument(New Point(e.X, e.Y))
@@ -617,8 +621,8 @@ Public Class GraphicDocument
                 ' keeps a press without movement at 1 × 1.
                 Dim dx As Integer = e.X - Me.mouseOrigin.X
                 Dim dy As Integer = e.Y - Me.mouseOrigin.Y
-                Dim x As Integer = Me.selectionRect.Location.X
-                Dim y As Integer = Me.selectionRect.Location.Y
+                Dim x As Integer = Me.mouseOrigin.X
+                Dim y As Integer = Me.mouseOrigin.Y
                 If dx < 0 Then
                     x = Me.mouseOrigin.X + dx
                     dx = dx * -1
@@ -817,8 +821,8 @@ Public Class GraphicDocument
 
     ''' <summary>
     ''' Tracks the element under a dragged object the way MouseMove tracks hover: leave goes to the
-    ''' old target, then enter to the new one. The move call goes to the target stored before this
-    ''' call; the new target is stored last.
+    ''' old target, then enter to the new one. The move call goes to the new target, which is
+    ''' stored last.
     ''' </summary>
     Public Sub DragDispatcher(ByVal sender As Object, ByVal x As Integer, ByVal y As Integer)
         Dim newTarget As GraphicElement = Me.PaintJobs.getTopElementAt(x, y, sender)
@@ -832,8 +836,8 @@ Public Class GraphicDocument
                 newTarget.MouseDragEnterDispatcher(Me, newEvent, sender)
             End If
         End If
-        If Not Me.dragTarget Is Nothing Then   'Maus MoveDispatcher an die Stelle einhängen
-            Me.dragTarget.MouseDragMoveDispatcher(Me, newEvent, sender)
+        If Not newTarget Is Nothing Then   'Maus MoveDispatcher an die Stelle einhängen
+            newTarget.MouseDragMoveDispatcher(Me, newEvent, sender)
         End If
         Me.dragTarget = newTarget
     End Sub
@@ -998,8 +1002,8 @@ Public Class GraphicDocument
     ''' <summary>
     ''' Writes a compressed XML file: a document root whose application and version attributes must
     ''' match the arguments of loadXML exactly, then metadata, then content. Without contentToSave
-    ''' the whole paint list is saved in paint order. Errors are caught and written to the console
-    ''' only when _debug is set; the caller is not told.
+    ''' the whole paint list is saved in paint order. Errors are written to the console when _debug
+    ''' is set and are passed on to the caller.
     ''' </summary>
     Public Overridable Sub saveXML(ByVal filePath As String, Optional ByVal contentToSave As ArrayList = Nothing, Optional ByVal appName As String = "Dokument", Optional ByVal versionMajor As Integer = 1, Optional ByVal versionMinor As Integer = 0)
         Dim arr As ArrayList = contentToSave
@@ -1030,15 +1034,17 @@ Public Class GraphicDocument
             writer.WriteEndElement()
             writer.WriteEndDocument()
             writer.Flush()
+            writer.Close()
 
         Catch ex As Exception
             If Me._debug = True Then System.Console.Out.WriteLine(ex.ToString)
+            Throw
         Finally
-            ' The inner Try absorbs Close on a stream that was never created when opening failed.
+            ' Streams that were never created when opening failed are skipped.
             Try
-                fileStream.Close()
-                writerStream.Close()
-                writer.Close()
+                If Not writer Is Nothing Then writer.Close()
+                If Not writerStream Is Nothing Then writerStream.Close()
+                If Not fileStream Is Nothing Then fileStream.Close()
             Catch ex As Exception
             End Try
             fileStream = Nothing
@@ -1219,7 +1225,7 @@ Public Class GraphicDocument
         Dim readerStream As C1ZStreamReader = Nothing
         Dim reader As System.Xml.XmlTextReader = Nothing
         Try
-            fileStream = New System.IO.FileStream(filePath, IO.FileMode.Open)
+            fileStream = New System.IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read)
             readerStream = New C1ZStreamReader(fileStream)
             reader = New System.Xml.XmlTextReader(readerStream)
             ' With no resolver, external DTDs and entities referenced by the file are not fetched.
@@ -1768,8 +1774,10 @@ Public Class GraphicDocument
     ''' </summary>
     Public Sub clear()
         If Me.isMouseEditing = True Then
+            Me.Controls.Remove(Me.mouseEditingElement.Editor)
             Me.mouseEditingElement.EditorCanceledImpl(Me, New EventArgs)
             Me.isMouseEditing = False
+            Me.mouseEditingElement = Nothing
         End If
         If Not Me.pathUnderConstruction Is Nothing Then
             Me.pathUnderConstruction.Dispose()
@@ -1907,7 +1915,7 @@ Public Class GraphicDocument
                         doc.RenderDirectRectangle(0 - doc.PageSettings.Margins.Bottom, Me._pixelProPageY + 1, doc.PageSettings.PaperSize.Height, doc.PageSettings.PaperSize.Width, System.Drawing.Color.White, 1, System.Drawing.Color.White)
                     Else
                         doc.RenderDirectRectangle(0 - doc.PageSettings.Margins.Left, 0 - doc.PageSettings.Margins.Top, 0, doc.PageSettings.PaperSize.Height, System.Drawing.Color.White, 1, System.Drawing.Color.White)
-                        doc.RenderDirectRectangle(doc.PageSettings.PaperSize.Width - doc.PageSettings.Margins.Right - doc.PageSettings.Margins.Right, 0 - doc.PageSettings.Margins.Top, doc.PageSettings.PaperSize.Width + doc.PageSettings.Margins.Right, doc.PageSettings.PaperSize.Height, System.Drawing.Color.White, 1, System.Drawing.Color.White)
+                        doc.RenderDirectRectangle(doc.PageSettings.PaperSize.Width - doc.PageSettings.Margins.Left - doc.PageSettings.Margins.Right, 0 - doc.PageSettings.Margins.Top, doc.PageSettings.PaperSize.Width + doc.PageSettings.Margins.Right, doc.PageSettings.PaperSize.Height, System.Drawing.Color.White, 1, System.Drawing.Color.White)
                         doc.RenderDirectRectangle(0 - doc.PageSettings.Margins.Left, 0 - doc.PageSettings.Margins.Top, doc.PageSettings.PaperSize.Width, 0, System.Drawing.Color.White, 1, System.Drawing.Color.White)
                         doc.RenderDirectRectangle(0 - doc.PageSettings.Margins.Left, Me._pixelProPageY + 1, doc.PageSettings.PaperSize.Width, doc.PageSettings.PaperSize.Height, System.Drawing.Color.White, 1, System.Drawing.Color.White)
                     End If
