@@ -228,6 +228,7 @@ Partial Public Class GraphicEditor
             Document.applyPageSetup()
             Document.fireDirtyChangeMetaDataChangedEvent("PageSetup")
         End If
+        p.Dispose()
     End Sub
 
     ' PrintPreview
@@ -335,7 +336,7 @@ Partial Public Class GraphicEditor
         ' The flag is not reset here; LoadDocument sets it again before its own load.
         canApplyMetaData = False
         Dim newPJ As PaintJobArrayList = doc.loadXML(filePath, "Dokument", 1, 0)
-        If newPJ.Count > 0 Then
+        If newPJ IsNot Nothing AndAlso newPJ.Count > 0 Then
             newPJ.selectAll()
             With Document
                 .deselectAll()
@@ -373,9 +374,13 @@ Partial Public Class GraphicEditor
         Dim bitmap As Bitmap = New Bitmap(Document.Width, Document.Height, Imaging.PixelFormat.Format32bppArgb)
         Dim g As Graphics = Graphics.FromImage(bitmap)
         Dim pe As PaintEventArgs = New PaintEventArgs(g, New Rectangle(0, 0, Document.Width, Document.Height))
-        g.FillRectangle(New SolidBrush(backColor), pe.ClipRectangle)
+        Using br As New SolidBrush(backColor)
+            g.FillRectangle(br, pe.ClipRectangle)
+        End Using
         Document.drawOn(pe)
         bitmap.Save(filePath, imgFormat)
+        g.Dispose()
+        bitmap.Dispose()
     End Sub
     Public Sub exportPDF(ByVal filePath As String)
         Dim primiDoc As C1.C1PrintDocument.C1PrintDocument = Document.documentRenderer
@@ -626,8 +631,11 @@ Partial Public Class GraphicEditor
             Dim bitmap As Bitmap = New Bitmap(Document.Width, Document.Height, Imaging.PixelFormat.Format32bppArgb)
             Dim g As Graphics = Graphics.FromImage(bitmap)
             Dim pe As PaintEventArgs = New PaintEventArgs(g, New Rectangle(0, 0, Document.Width, Document.Height))
-            g.FillRectangle(New SolidBrush(Document.BackColor), pe.ClipRectangle)
+            Using br As New SolidBrush(Document.BackColor)
+                g.FillRectangle(br, pe.ClipRectangle)
+            End Using
             Document.drawOn(pe)
+            g.Dispose()
             Windows.Forms.Clipboard.SetDataObject(bitmap)
         Else
             Dim bitmap As Bitmap = Document.documentRenderer.PageAsBitmap(pageNum, resolution)
@@ -646,6 +654,7 @@ Partial Public Class GraphicEditor
         If VRuler IsNot Nothing Then
             VRuler.Refresh()
         End If
+        MyBase.OnPaint(e)
     End Sub
 
     ' !!!!   CURSOR ESCAPE   !!!!
