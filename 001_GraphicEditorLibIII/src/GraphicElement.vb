@@ -740,8 +740,8 @@ Public Class GraphicElement
     Name = CStr(e.newValue)
     If Not Document Is Nothing Then
       Document.Refresh()
+      Document.fireDirtyChangePropertyChangedEvent("Name")
     End If
-    Document.fireDirtyChangePropertyChangedEvent("Name")
   End Sub
 
 #End Region
@@ -1109,7 +1109,7 @@ Public Class GraphicElement
     addProperty(PropertyCategorySonstiges)
 
     PropertyTextEntryID = New PropertyTextEntry(Nothing, "ID", ID)
-    PropertyTextEntryName = New PropertyTextEntry(Nothing, "Name", "")
+    PropertyTextEntryName = New PropertyTextEntry(Nothing, "Name", Name)
     If Not TypeOf (Me) Is PathElement Then
       Dim loc As Point = Location
       If Not Document Is Nothing Then
@@ -1550,9 +1550,11 @@ Public Class GraphicElement
     Dim grXgr As Graphics = Document.CreateGraphics()
     If tmpReg.IsEmpty(grXgr) Then
       grXgr.Dispose()
+      tmpReg.Dispose()
       Return False
     Else
       grXgr.Dispose()
+      tmpReg.Dispose()
       Return True
     End If
   End Function
@@ -2042,7 +2044,9 @@ Public Class GraphicElement
         coolColor = ForeColor
       End If
     End If
-    grXgr.FillRectangle(New SolidBrush(coolColor), 0, 0, Width, Height)
+    Dim coolBrush As New SolidBrush(coolColor)
+    grXgr.FillRectangle(coolBrush, 0, 0, Width, Height)
+    coolBrush.Dispose()
 
   End Sub
 
@@ -2361,7 +2365,7 @@ Public Class GraphicElement
 
   Public Sub MouseEnterDispatcher(ByVal sender As Object, ByVal e As MouseEventArgs)
 
-    Dim mouseEvent As New MouseEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta)
+    Dim mouseEvent As New MouseEventArgs(e.Button, e.Clicks, e.X - X, e.Y - Y, e.Delta)
 
     Dim elem As GraphicElement
     elem = GraphicElements.getTopElementAt(mouseEvent.X, mouseEvent.Y)
