@@ -91,8 +91,10 @@ Public Class PageSetupControl
             Else
                 ' As in the If branch, the selection change can reset _isValid through the
                 ' handler, so it is set to False and the printer name is assigned afterwards.
-                cbDrucker.SelectedIndex = 0
-                PrinterSettings.PrinterName = cbDrucker.Items(0)
+                If cbDrucker.Items.Count > 0 Then
+                    cbDrucker.SelectedIndex = 0
+                    PrinterSettings.PrinterName = cbDrucker.Items(0)
+                End If
                 _isValid = False
             End If
 
