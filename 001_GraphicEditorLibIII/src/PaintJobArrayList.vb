@@ -16,15 +16,15 @@ Public Class PaintJobArrayList
     Public Sub Dispose() Implements System.IDisposable.Dispose
         ' Both lists are taken before the list is cleared, because afterwards every getter
         ' would return an empty list.
-        Dim paths As System.Collections.ArrayList = getSelectedPathElements()
-        Dim selected As System.Collections.ArrayList = getSelectedElements()
+        Dim paths As System.Collections.ArrayList = getPathElements()
+        Dim selected As System.Collections.ArrayList = CType(_array.Clone(), System.Collections.ArrayList)
         Dim p As PathElement
         Dim ob As GraphicElement
         Dim it As System.Collections.IEnumerator = paths.GetEnumerator
         Dim it2 As System.Collections.IEnumerator
         While (it.MoveNext())
             p = CType(it.Current(), PathElement)
-            ' Selected paths are unhooked from their endpoints before any element is disposed.
+            ' Paths are unhooked from their endpoints before any element is disposed.
             If (Not p.StartPathPoint Is Nothing) Then p.StartPathPoint.Disconnect()
             If (Not p.EndPathPoint Is Nothing) Then p.EndPathPoint.Disconnect()
         End While
@@ -33,8 +33,7 @@ Public Class PaintJobArrayList
         it2 = selected.GetEnumerator
         While (it2.MoveNext())
             ob = CType(it2.Current(), GraphicElement)
-            ' Only elements that were selected are disposed; unselected ones are just dropped
-            ' from the list.
+            ' Every element that was in the list is disposed.
             ob.Dispose()
         End While
     End Sub
