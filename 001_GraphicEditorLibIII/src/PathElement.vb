@@ -178,9 +178,9 @@ Public Class PathElement
         reg.Intersect(clientRect)
         Dim g As Graphics = Document.CreateGraphics()
         If reg.IsEmpty(g) Then
-            g.Dispose() : Return False
+            g.Dispose() : reg.Dispose() : Return False
         End If
-        g.Dispose() : Return True
+        g.Dispose() : reg.Dispose() : Return True
     End Function
     Public Overrides Function Contains(ByVal clientPt As System.Drawing.Point) As Boolean
         If Not Visible() Then Return False
@@ -202,9 +202,9 @@ Public Class PathElement
         reg.Intersect(New Rectangle(clientPt.X, clientPt.Y, 1, 1))
         Dim g As Graphics = Document.CreateGraphics()
         If reg.IsEmpty(g) Then
-            g.Dispose() : Return False
+            g.Dispose() : reg.Dispose() : Return False
         End If
-        g.Dispose() : Return True
+        g.Dispose() : reg.Dispose() : Return True
     End Function
 
 
@@ -399,7 +399,9 @@ Public Class PathElement
         Dim punkt2 As Point = Me.relativerPunkt(baseCutPoint, p1, CInt(selectionDeltaLine + p.Width()), -90)
         Dim pts() As Point = {p2, punkt1, punkt2, p2}
 
-        g.FillPolygon(New SolidBrush(p.Color), pts)
+        Using br As New SolidBrush(p.Color)
+            g.FillPolygon(br, pts)
+        End Using
     End Sub
     Public Sub printArrow(ByVal doc As C1PrintDocument, ByVal p As Pen, ByVal p1 As Point, ByVal p2 As Point)
         Dim baseCutPoint As Point = Me.relativerPunkt(p2, p1, CInt(2 * selectionDeltaLine + p.Width()), 0)
@@ -430,6 +432,8 @@ Public Class PathElement
                     If Arrow = ArrowType.DOUBLE_ARROW Then
                         p1 = relativerPunkt(ppFrom.MidPoint(), ppTo.MidPoint(), selectionDeltaLine + PenSize, 0)
                         realP1 = p1
+                        p2 = relativerPunkt(ppTo.MidPoint(), ppFrom.MidPoint(), selectionDeltaLine + PenSize, 0)
+                        realP2 = p2
                     ElseIf Arrow = ArrowType.SINGLE_ARROW Then
                         p2 = relativerPunkt(ppTo.MidPoint(), ppFrom.MidPoint(), selectionDeltaLine + PenSize, 0)
                         realP2 = p2
@@ -480,6 +484,7 @@ Public Class PathElement
             pen.DashStyle = Drawing2D.DashStyle.Dash
         End If
         drawPathImpl(e, pen)
+        pen.Dispose()
     End Sub
     Public Overridable Sub PrintLine(ByVal doc As C1PrintDocument, ByVal fromX As Integer, ByVal fromY As Integer, ByVal toX As Integer, ByVal toY As Integer, ByVal lineColor As Color, ByVal lineWidth As Double, ByVal dashed As Boolean)
         If Not dashed Then
@@ -542,11 +547,15 @@ Public Class PathElement
                 realP2.X -= offsetX - Me.X : realP2.Y -= offsetY - Me.Y
                 realP1 = New Point(realP1.X, realP1.Y)
                 realP2 = New Point(realP2.X, realP2.Y)
+                Dim tipP1 As Point = realP1
+                Dim tipP2 As Point = realP2
                 If i = 1 AndAlso j = PathPoints.Count() - 1 Then
                     ' derzeit zweitletzter punkt
                     If Arrow = ArrowType.DOUBLE_ARROW Then
                         p1 = relativerPunkt(realP1, realP2, selectionDeltaLine + PenSize, 0)
                         realP1 = p1
+                        p2 = relativerPunkt(realP2, realP1, selectionDeltaLine + PenSize, 0)
+                        realP2 = p2
                     ElseIf Arrow = ArrowType.SINGLE_ARROW Then
                         p2 = relativerPunkt(realP2, realP1, selectionDeltaLine + PenSize, 0)
                         realP2 = p2
@@ -567,14 +576,15 @@ Public Class PathElement
                 PrintLine(doc, realP1.X, realP1.Y, realP2.X, realP2.Y, pen.Color, pen.Width, Dashed)
                 If i = 1 Then
                     If Arrow = ArrowType.DOUBLE_ARROW Then
-                        printArrow(doc, pen, realP2, realP1)
+                        printArrow(doc, pen, tipP2, tipP1)
                     End If
                 End If
                 If j = PathPoints.Count() - 1 Then
                     If Arrow = ArrowType.DOUBLE_ARROW OrElse Arrow = ArrowType.SINGLE_ARROW Then
-                        printArrow(doc, pen, realP1, realP2)
+                        printArrow(doc, pen, tipP1, tipP2)
                     End If
                 End If
+                pen.Dispose()
             End If
             i += 1
             ppFrom = ppTo
@@ -637,11 +647,14 @@ Public Class PathElement
                 gpath = New Drawing2D.GraphicsPath()
                 drawLinePath(gpath, ppFrom.MidPoint(), ppTo.MidPoint())
                 Dim reg As Region = New Region(gpath)
+                gpath.Dispose()
                 reg.Intersect(New Rectangle(clientX, clientY, 1, 1))
                 If Not reg.IsEmpty(g) Then
+                    reg.Dispose()
                     g.Dispose()
                     Return idx
                 End If
+                reg.Dispose()
             End If
             ppFrom = ppTo
             idx += 1
