@@ -59,7 +59,9 @@ Public Class PathPoint : Inherits GraphicElement
         Else
             fc = Me.ForeColor
         End If
-        e.Graphics.FillRectangle(New SolidBrush(fc), 0, 0, Me.Width, Me.Height)
+        Using br As New SolidBrush(fc)
+            e.Graphics.FillRectangle(br, 0, 0, Me.Width, Me.Height)
+        End Using
     End Sub
 
     Public Overrides Sub OnPrint(ByVal doc As C1.C1PrintDocument.C1PrintDocument, Optional ByVal offsetX As Integer = 0, Optional ByVal offsetY As Integer = 0)
