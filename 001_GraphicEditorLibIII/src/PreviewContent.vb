@@ -149,8 +149,10 @@ Public Class PreviewContent
             tmpCloneTransform.Translate(paintJob.X, paintJob.Y)
             g.Transform = tmpCloneTransform
             paintJob.PaintImpl(e)
+            tmpCloneTransform.Dispose()
         Next
         g.Transform = tm
+        tm.Dispose()
 
         'Selektionsrect zeichnen
         If Document.SelectionRectangle IsNot Nothing Then
@@ -169,10 +171,13 @@ Public Class PreviewContent
             End If
             startpoint = Document.getPathUnderConstruction.PointToDocument(startpoint)
             Dim endpoint As Point = Document.PointToClient(Control.MousePosition)
-            g.DrawLine(New Pen(Color.Gray), startpoint, endpoint)
+            Using grayPen As New Pen(Color.Gray)
+                g.DrawLine(grayPen, startpoint, endpoint)
+            End Using
         End If
 
         'Viewframe zeichnen
+        If Document.Editor Is Nothing Then Exit Sub
         _viewFrameRect.X = 0 - Document.Editor.AutoScrollPosition.X
         _viewFrameRect.Y = 0 - Document.Editor.AutoScrollPosition.Y
         If doc.Editor.VScrollVisible Then
