@@ -119,10 +119,10 @@ Public Class PreviewControl
             r.Y += 5
 
             'Fläche
-            .FillRectangle(New SolidBrush(Color.DarkGray), r)
+            .FillRectangle(Brushes.DarkGray, r)
 
             'Rahmen - Full Size
-            .DrawRectangle(New Pen(Color.Black), 0, 0, Me.Width - 1, Me.Height - 1)
+            .DrawRectangle(Pens.Black, 0, 0, Me.Width - 1, Me.Height - 1)
         End With
     End Sub
 
