@@ -56,6 +56,7 @@ Public Class RulerControl
         End Get
         Set(ByVal Value As Integer)
             _offset = Value
+            Refresh()
         End Set
     End Property
 
@@ -170,7 +171,7 @@ Public Class RulerControl
     Protected Overridable Sub PaintHorizontalRulerPixel(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim i, tickCount, tickLength As Integer
         Dim g As Graphics = e.Graphics
-        Dim pen1 As New Pen(Color.Black, 1)
+        Dim pen1 As Pen = Pens.Black
         Dim minutese, hourse As Integer
         Dim showText As Boolean
         Dim strText As String
@@ -247,7 +248,9 @@ Public Class RulerControl
         End If
         ' Must stay last: covers labels, ticks and the marker that spill into the margin before
         ' Offset.
-        g.FillRectangle(New SolidBrush(BackColor), 0, 0, Me.Offset, Me.Height)
+        Using backBrush As New SolidBrush(BackColor)
+            g.FillRectangle(backBrush, 0, 0, Me.Offset, Me.Height)
+        End Using
 
 
     End Sub
@@ -260,7 +263,7 @@ Public Class RulerControl
         Dim g As Graphics = e.Graphics
         Dim i, tickCount, tickLength As Integer
         Dim minutese, hourse As Integer
-        Dim pen1 As New Pen(Color.Black, 1)
+        Dim pen1 As Pen = Pens.Black
 
         Dim showText As Boolean
         Dim strText As String
@@ -323,7 +326,9 @@ Public Class RulerControl
             g.FillPolygon(Me.textBrush, myArray)
         End If
 
-        g.FillRectangle(New SolidBrush(BackColor), 0, 0, Me.Width, Me.Offset)
+        Using backBrush As New SolidBrush(BackColor)
+            g.FillRectangle(backBrush, 0, 0, Me.Width, Me.Offset)
+        End Using
 
 
     End Sub
@@ -337,7 +342,7 @@ Public Class RulerControl
     Protected Overridable Sub PaintHorizontalRulerCm(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim i, tickCount, tickLength As Integer
         Dim g As Graphics = e.Graphics
-        Dim pen1 As New Pen(Color.Black, 1)
+        Dim pen1 As Pen = Pens.Black
         Dim minutese, hourse As Integer
         Dim showText As Boolean
         Dim strText As String
@@ -405,7 +410,9 @@ Public Class RulerControl
 
         End If
         ' Must stay last for the same reason as in the pixel scale.
-        g.FillRectangle(New SolidBrush(BackColor), 0, 0, Offset, Me.Height)
+        Using backBrush As New SolidBrush(BackColor)
+            g.FillRectangle(backBrush, 0, 0, Offset, Me.Height)
+        End Using
 
     End Sub
     ''' <summary>
@@ -416,7 +423,7 @@ Public Class RulerControl
         Dim g As Graphics = e.Graphics
         Dim i, tickCount, tickLength As Integer
         Dim minutese, hourse As Integer
-        Dim pen1 As New Pen(Color.Black, 1)
+        Dim pen1 As Pen = Pens.Black
 
         Dim showText As Boolean
         Dim strText As String
@@ -479,7 +486,9 @@ Public Class RulerControl
             g.FillPolygon(Me.textBrush, myArray)
         End If
 
-        g.FillRectangle(New SolidBrush(BackColor), 0, 0, Me.Width, Me.Offset)
+        Using backBrush As New SolidBrush(BackColor)
+            g.FillRectangle(backBrush, 0, 0, Me.Width, Me.Offset)
+        End Using
 
     End Sub
 
@@ -504,6 +513,7 @@ Public Class RulerControl
 
 
         End If
+        MyBase.OnPaint(e)
     End Sub
     ''' <summary>
     ''' Fixed scale from Offset that ignores Editor scrolling and Document, with a major tick every
@@ -512,9 +522,9 @@ Public Class RulerControl
     Protected Sub OnPaint2(ByVal e As System.Windows.Forms.PaintEventArgs)
 
         Dim g As Graphics = e.Graphics
-        Dim pen1 As New Pen(Color.Black, 1)
+        Dim pen1 As Pen = Pens.Black
 
-        g.FillRectangle(New SolidBrush(BackColor), Me.Bounds)
+        g.FillRectangle(New SolidBrush(BackColor), Me.ClientRectangle)
 
         If Orientation = RulerOrientation.HORIZONTAL Then
             Dim tickCount As Integer = CInt(Me.Width / 10) + 1
