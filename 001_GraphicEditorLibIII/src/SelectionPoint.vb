@@ -133,7 +133,9 @@ Public Class SelectionPoint
             End If
         End If
 
-        g.FillRectangle(New SolidBrush(fgCol), 0, 0, Width, Height)
+        Using br As New SolidBrush(fgCol)
+            g.FillRectangle(br, 0, 0, Width, Height)
+        End Using
     End Sub
 
 
