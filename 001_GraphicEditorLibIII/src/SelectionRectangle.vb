@@ -67,7 +67,13 @@ Public Class SelectionRectangle
         Dim reg2 As New Region(grPath2)
         Dim res As Region = reg1.Clone
         res.Intersect(reg2)
+        Dim oldReg As Region = Me.Region
         Me.Region = res
+        If oldReg IsNot Nothing AndAlso oldReg IsNot res Then oldReg.Dispose()
+        reg1.Dispose()
+        reg2.Dispose()
+        grPath.Dispose()
+        grPath2.Dispose()
     End Sub
     ''' <summary>
     ''' Nothing is drawn here; only the black BackColor shows, inside Region.
