@@ -87,12 +87,14 @@ Partial Public Class EditorForm
     End Sub
 
     Public Sub writeProperties()
-        props.setPropertyPoint("APP_WINDOW_LOCATION", Me.Location)
-        props.setPropertySize("APP_WINDOW_SIZE", Me.Size)
-        ' The bounds come from location and size. For example, (10,20) with 696x469 gives
-        ' Rectangle(10,20,696,469).
-        props.setPropertyRectangle("APP_WINDOW_BOUNDS", New Rectangle(Me.Location.X, Me.Location.Y, Me.Size.Width, Me.Size.Height))
-        props.setPropertyInteger("APP_WINDOW_STATE", Me.WindowState)
+        If Me.WindowState <> FormWindowState.Minimized Then
+            props.setPropertyPoint("APP_WINDOW_LOCATION", Me.Location)
+            props.setPropertySize("APP_WINDOW_SIZE", Me.Size)
+            ' The bounds come from location and size. For example, (10,20) with 696x469 gives
+            ' Rectangle(10,20,696,469).
+            props.setPropertyRectangle("APP_WINDOW_BOUNDS", New Rectangle(Me.Location.X, Me.Location.Y, Me.Size.Width, Me.Size.Height))
+            props.setPropertyInteger("APP_WINDOW_STATE", Me.WindowState)
+        End If
         props.setPropertyString("APP_DIRECTORY", props.getPropertyString("APP_DIRECTORY"))
         props.setPropertyString("APP_WORKING_DIRECTORY", props.getPropertyString("APP_WORKING_DIRECTORY"))
         props.setPropertyBoolean("APP_SHOW_STARTUPSHIELD", props.getPropertyBoolean("APP_SHOW_STARTUPSHIELD"))
@@ -329,6 +331,9 @@ Partial Public Class EditorForm
                     ' Saves through the editor control's own handler, with the form as sender and
                     ' no click arguments.
                     RtEditorControl1.C1CommandSave_Click(Me, Nothing)
+                    If RtEditorControl1.RTEditor.Dirty Then
+                        Return False
+                    End If
                 Case MsgBoxResult.No ' Programm verlassen ohne zu speichern
                 Case MsgBoxResult.Cancel
                     Return False
