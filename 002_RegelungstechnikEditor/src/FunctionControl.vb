@@ -246,7 +246,7 @@ Partial Public Class FunctionControl
             _zeroScaleWidth = _plotRangeToX - _plotRangeFromX
             If _plotRangeFromY < 0 Then
                 If _plotRangeToY < 0 Then
-                    _zeroScaleHeight = Math.Abs(_plotRangeToY) - Math.Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Math.Abs(_plotRangeFromY) - Math.Abs(_plotRangeToY)
                 Else
                     ' For a range crossing zero this equals To - From. For example, -2..2 gives
                     ' height 4 and midpoint 0.
@@ -303,7 +303,7 @@ Partial Public Class FunctionControl
 
             If _plotRangeFromY < 0 Then
                 If _plotRangeToY < 0 Then
-                    _zeroScaleHeight = Math.Abs(_plotRangeToY) - Math.Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Math.Abs(_plotRangeFromY) - Math.Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Math.Abs(_plotRangeToY) + Math.Abs(_plotRangeFromY)
                 End If
@@ -422,7 +422,7 @@ Partial Public Class FunctionControl
             _zeroScaleWidth = _plotRangeToX - _plotRangeFromX
             If _plotRangeFromY < 0 Then
                 If _plotRangeToY < 0 Then
-                    _zeroScaleHeight = Math.Abs(_plotRangeToY) - Math.Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Math.Abs(_plotRangeFromY) - Math.Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Math.Abs(_plotRangeToY) + Math.Abs(_plotRangeFromY)
                 End If
@@ -475,7 +475,7 @@ Partial Public Class FunctionControl
             _zeroScaleWidth = _plotRangeToX - _plotRangeFromX
             If _plotRangeFromY < 0 Then
                 If _plotRangeToY < 0 Then
-                    _zeroScaleHeight = Math.Abs(_plotRangeToY) - Math.Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Math.Abs(_plotRangeFromY) - Math.Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Math.Abs(_plotRangeToY) + Math.Abs(_plotRangeFromY)
                 End If
@@ -528,7 +528,7 @@ Partial Public Class FunctionControl
         Dim _plotRange As Double = 0
         If _plotRangeFromY < 0 Then
             If _plotRangeToY < 0 Then
-                _plotRange = Math.Abs(_plotRangeToY) - Math.Abs(_plotRangeFromY)
+                _plotRange = Math.Abs(_plotRangeFromY) - Math.Abs(_plotRangeToY)
             Else
                 _plotRange = Math.Abs(_plotRangeToY) + Math.Abs(_plotRangeFromY)
             End If
