@@ -240,7 +240,7 @@ Public Class ParametricFunctionControl
             ' of 4 and a midpoint of 0.
             If (_plotRangeFromX < 0) Then
                 If (_plotRangeToX < 0) Then
-                    _zeroScaleWidth = Abs(_plotRangeToX) - Abs(_plotRangeFromX)
+                    _zeroScaleWidth = Abs(_plotRangeFromX) - Abs(_plotRangeToX)
                 Else
                     _zeroScaleWidth = Abs(_plotRangeToX) + Abs(_plotRangeFromX)
                 End If
@@ -249,7 +249,7 @@ Public Class ParametricFunctionControl
             End If
             If (_plotRangeFromY < 0) Then
                 If (_plotRangeToY < 0) Then
-                    _zeroScaleHeight = Abs(_plotRangeToY) - Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Abs(_plotRangeFromY) - Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Abs(_plotRangeToY) + Abs(_plotRangeFromY)
                 End If
@@ -293,7 +293,7 @@ Public Class ParametricFunctionControl
             _totalScaleValue = 0
             If (_plotRangeFromX < 0) Then
                 If (_plotRangeToX < 0) Then
-                    _zeroScaleWidth = Abs(_plotRangeToX) - Abs(_plotRangeFromX)
+                    _zeroScaleWidth = Abs(_plotRangeFromX) - Abs(_plotRangeToX)
                 Else
                     _zeroScaleWidth = Abs(_plotRangeToX) + Abs(_plotRangeFromX)
                 End If
@@ -302,7 +302,7 @@ Public Class ParametricFunctionControl
             End If
             If (_plotRangeFromY < 0) Then
                 If (_plotRangeToY < 0) Then
-                    _zeroScaleHeight = Abs(_plotRangeToY) - Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Abs(_plotRangeFromY) - Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Abs(_plotRangeToY) + Abs(_plotRangeFromY)
                 End If
@@ -348,7 +348,7 @@ Public Class ParametricFunctionControl
                 Dim plotRangeWidth As Double = 0
                 If (_plotRangeFromX < 0) Then
                     If (_plotRangeToX < 0) Then
-                        plotRangeWidth = Abs(_plotRangeToX) - Abs(_plotRangeFromX)
+                        plotRangeWidth = Abs(_plotRangeFromX) - Abs(_plotRangeToX)
                     Else
                         plotRangeWidth = Abs(_plotRangeToX) + Abs(_plotRangeFromX)
                     End If
@@ -405,7 +405,7 @@ Public Class ParametricFunctionControl
             _zeroScaleWidth = _plotRangeToX - _plotRangeFromX
             If (_plotRangeFromY < 0) Then
                 If (_plotRangeToY < 0) Then
-                    _zeroScaleHeight = Abs(_plotRangeToY) - Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Abs(_plotRangeFromY) - Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Abs(_plotRangeToY) + Abs(_plotRangeFromY)
                 End If
@@ -448,7 +448,7 @@ Public Class ParametricFunctionControl
             _zeroScaleWidth = _plotRangeToX - _plotRangeFromX
             If (_plotRangeFromY < 0) Then
                 If (_plotRangeToY < 0) Then
-                    _zeroScaleHeight = Abs(_plotRangeToY) - Abs(_plotRangeFromY)
+                    _zeroScaleHeight = Abs(_plotRangeFromY) - Abs(_plotRangeToY)
                 Else
                     _zeroScaleHeight = Abs(_plotRangeToY) + Abs(_plotRangeFromY)
                 End If
@@ -496,7 +496,7 @@ Public Class ParametricFunctionControl
                 Dim plotRangeHeight As Double = 0
                 If (_plotRangeFromY < 0) Then
                     If (_plotRangeToY < 0) Then
-                        plotRangeHeight = Abs(_plotRangeToY) - Abs(_plotRangeFromY)
+                        plotRangeHeight = Abs(_plotRangeFromY) - Abs(_plotRangeToY)
                     Else
                         plotRangeHeight = Abs(_plotRangeToY) + Abs(_plotRangeFromY)
                     End If
