@@ -130,7 +130,7 @@ Public Class PositionWheel
             Exit Sub
         End If
         Dim g As Graphics = e.Graphics
-        Dim p As New Pen(Me.ForeColor)
+        Using p As New Pen(Me.ForeColor)
 
         If TickStyle = Forms.TickStyle.Both Or TickStyle = Forms.TickStyle.TopLeft Then
             If Orientation = Orientation.Horizontal Then
@@ -184,6 +184,7 @@ Public Class PositionWheel
                 Next
             End If
         End If
+        End Using
     End Sub
 
     ''' <summary>
@@ -198,7 +199,9 @@ Public Class PositionWheel
         ' The frame can collapse to nothing when ticks take up both sides of a short control.
         If frame.Width <= 0 OrElse frame.Height <= 0 Then Exit Sub
 
-        g.FillRectangle(New SolidBrush(Color.FromArgb(255, 45, 45, 45)), frame)
+        Using frameBrush As New SolidBrush(Color.FromArgb(255, 45, 45, 45))
+            g.FillRectangle(frameBrush, frame)
+        End Using
 
         ' fancy stuff
         Dim b, c As LinearGradientBrush
@@ -210,6 +213,8 @@ Public Class PositionWheel
             c = New LinearGradientBrush(New Point(sepR.X - 1, sepR.Y), New Point(sepR.X + sepR.Width, sepR.Y), Color.Gray, BackColor)
             g.FillRectangle(b, sepL)
             g.FillRectangle(c, sepR)
+            b.Dispose()
+            c.Dispose()
         Else
             Dim sepT, sepB As Rectangle
             sepT = New Rectangle(frame.X, frame.Y, frame.Width, frame.Y + 7)
@@ -219,6 +224,8 @@ Public Class PositionWheel
             bottomBrush = New LinearGradientBrush(New Point(sepB.X, sepB.Y - 1), New Point(sepB.X, sepB.Y + sepB.Height), Color.Gray, BackColor)
             g.FillRectangle(topBrush, sepT)
             g.FillRectangle(bottomBrush, sepB)
+            topBrush.Dispose()
+            bottomBrush.Dispose()
         End If
     End Sub
 
@@ -266,13 +273,15 @@ Public Class PositionWheel
 
         g.FillRectangle(upperBrush, upperWheel)
         g.FillRectangle(lowerBrush, lowerWheel)
+        upperBrush.Dispose()
+        lowerBrush.Dispose()
 
         ' Die Lage der Rillen hängt vom Wert ab
         Dim lines As Integer
         ' The grooves repeat every 4 pixels, and this phase shifts them by one pixel per unit of
         ' Value, so the wheel seems to roll while dragging. Mod keeps the sign of Value, hence
-        ' Abs: Value = -6 gives -6 Mod 4 = -2, so lines = 2.
-        lines = Math.Abs(CInt(Value Mod 4))
+        ' adding 4: Value = -6 gives -6 Mod 4 = -2, so lines = 2.
+        lines = CInt(((Value Mod 4) + 4) Mod 4)
         Dim p As New Pen(Color.DarkGray)
 
         If Orientation = Orientation.Horizontal Then
@@ -340,6 +349,7 @@ Public Class PositionWheel
                 g.DrawLine(p, wheel.X - 1, wheel.Y + vcomp, wheel.X + wheel.Width, wheel.Y + vcomp)
             End If
         End If
+        p.Dispose()
     End Sub
 
     ''' <summary>
