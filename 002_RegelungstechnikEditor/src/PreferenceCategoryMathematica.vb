@@ -236,8 +236,8 @@ Public Class PreferenceCategoryMathematica
         ' Lets the cleared text box repaint before the blocking connection attempt.
         Application.DoEvents()
 
-        ' The launch program path is checked in either link mode.
-        If (File.Exists(TextBoxLaunchLinkName.Text) = False) Then
+        ' The launch program path is checked only in launch mode.
+        If (RadioButtonLaunch.Checked = True AndAlso File.Exists(TextBoxLaunchLinkName.Text) = False) Then
             TextBoxConnectionTest.AppendText("Verbindung konnte nicht hergestellt werden." & vbNewLine)
             TextBoxConnectionTest.AppendText("Bitte überprüfen Sie den Pfad zum Mathematica-Kernel!")
             isInitialized = False
@@ -289,6 +289,11 @@ Public Class PreferenceCategoryMathematica
                 Try
                     ' Runs on success as well, so the kernel never outlives the test.
                     kl.TerminateKernel()
+                Catch ex As Exception
+                End Try
+
+                Try
+                    kl.Close()
                 Catch ex As Exception
                 End Try
 

@@ -10,6 +10,7 @@ Namespace Wolfram.NETLink
     Sub Connect(ByVal timeoutMillis As Long)
     Sub WaitAndDiscardAnswer()
     Sub TerminateKernel()
+    Sub Close()
     Function EvaluateToInputForm(ByVal expr As String, ByVal pageWidth As Integer) As String
   End Interface
 
@@ -35,6 +36,9 @@ Namespace Wolfram.NETLink
     End Sub
 
     Public Sub TerminateKernel() Implements IKernelLink.TerminateKernel
+    End Sub
+
+    Public Sub Close() Implements IKernelLink.Close
     End Sub
 
     Public Function EvaluateToInputForm(ByVal expr As String, ByVal pageWidth As Integer) As String Implements IKernelLink.EvaluateToInputForm
