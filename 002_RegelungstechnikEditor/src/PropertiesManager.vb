@@ -111,6 +111,8 @@ Public Class PropertiesManager
     Catch ex As Exception
       If _debug Then Console.Out.WriteLine(ex.ToString())
       Return False
+    Finally
+      If xmlreader IsNot Nothing Then xmlreader.Close()
     End Try
     Return True
   End Function
@@ -123,9 +125,13 @@ Public Class PropertiesManager
     enableFireing = False
 
     Try
-      If FileLen(fileURL) <= 0 Then Return
+      If FileLen(fileURL) <= 0 Then
+        enableFireing = b
+        Return
+      End If
     Catch ex As Exception
       If _debug Then Console.Out.WriteLine(ex.ToString())
+      enableFireing = b
       Return
     End Try
 
@@ -203,6 +209,9 @@ Public Class PropertiesManager
       xmlreader.Close()
     Catch ex As Exception
       If _debug Then Console.Out.WriteLine(ex.ToString())
+    Finally
+      If xmlreader IsNot Nothing Then xmlreader.Close()
+      enableFireing = b
     End Try
 
     If _debug Then Console.Out.WriteLine("------------------> Ok!")
@@ -312,6 +321,8 @@ Public Class PropertiesManager
       xmlwriter.Close()
     Catch ex As Exception
       If _debug Then Console.Out.WriteLine(ex.ToString())
+    Finally
+      If xmlwriter IsNot Nothing Then xmlwriter.Close()
     End Try
 
     enableFireing = b
@@ -384,8 +395,8 @@ Public Class PropertiesManager
     setProperty(key, value)
   End Sub
   Public Function getPropertyFont(ByVal key As String) As Font
-    ' This reads only this manager's own table; the defaults are never consulted here.
-    Return CType(props(key), Font)
+    ' A missing key falls through to the defaults, as in the other typed getters.
+    Return CType(getProperty(key), Font)
   End Function
   Public Sub setPropertyFont(ByVal key As String, ByVal value As Font)
     setProperty(key, value)
