@@ -218,7 +218,9 @@ Public Class RTBranchPoint
             textCol = TextColor
         End If
 
-        g.FillEllipse(New SolidBrush(col), New Rectangle(0, 0, Width, Height))
+        Using br As New SolidBrush(col)
+            g.FillEllipse(br, New Rectangle(0, 0, Width, Height))
+        End Using
 
         ' The label rectangle is the element bounds grown by 10 on every side, so text keeps a
         ' 10-pixel gap from the dot.
@@ -358,6 +360,7 @@ Public Class RTBranchPoint
                 g.DrawString(_rightStrings(i), Font, sb, x, y + lineheight * i)
             Next
         End If
+        sb.Dispose()
     End Sub
 
     Public Overrides Sub OnDrawRegion(ByVal grPath As System.Drawing.Drawing2D.GraphicsPath)
