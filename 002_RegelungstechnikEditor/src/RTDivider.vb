@@ -105,6 +105,10 @@ Public Class RTDivider
         rightCP = Nothing
         bottomCP = Nothing
 
+        connectionPointTimer.Stop()
+        connectionPointTimer.Dispose()
+        pen.Dispose()
+
         MyBase.Dispose()
     End Sub
 
@@ -129,10 +133,13 @@ Public Class RTDivider
 
         blackPen = New Pen(currentAditionalForeColor, 2)
 
-        graph.FillRectangle(New SolidBrush(currentAditionalBackColor), New Rectangle(0, 0, Me.Width, Me.Height))
+        Using backBrush As New SolidBrush(currentAditionalBackColor)
+            graph.FillRectangle(backBrush, New Rectangle(0, 0, Me.Width, Me.Height))
+        End Using
         graph.DrawRectangle(blackPen, New Rectangle(0, 0, Me.Width, Me.Height))
 
         graph.DrawLine(blackPen, 0, Me.Height, Me.Width, 0)
+        blackPen.Dispose()
 
 
     End Sub
