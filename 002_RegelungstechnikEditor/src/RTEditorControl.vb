@@ -302,6 +302,7 @@ Public Class RTEditorControl
             ' Reset before loading, so a file without a simulator section does not keep the
             ' previous diagram's geometry.
             SimulatorGeometry = New SimulatorGeomData
+            _loadedEquations = Nothing
             editor.LoadDocument(OpenFileDialog1.FileName)
             ' _loadedEquations is filled by doc_LoadMetaDataXML during LoadDocument. It is Nothing
             ' when the file had no equations section. It is cleared afterwards so a later import
@@ -803,11 +804,12 @@ Public Class RTEditorControl
         Try
             win.updateDisplayValuesChanged(True, False)
             win.ShowDialog(Me)
+            win.Dispose()
             win = Nothing
         Catch ex As Wolfram.NETLink.MathLinkException
             ' On a MathLink failure, the kernel and all picture box links are dropped before the
             ' form is closed.
-            MathKernel.Link.TerminateKernel()
+            If Not MathKernel Is Nothing Then MathKernel.Link.TerminateKernel()
             MathKernel = Nothing
             win.FunctionControlResponse.MathPictureBox1.Link = Nothing
             win.FunctionControlNyquist.MathPictureBox1.Link = Nothing
@@ -815,6 +817,7 @@ Public Class RTEditorControl
             win.FunctionControlRootLocus.MathPictureBox1.Link = Nothing
             win.MathKernel.Link = Nothing
             win.Close()
+            win.Dispose()
             win = Nothing
             Console.Out.WriteLine("evaluation aborted")
         Catch ex As Exception
