@@ -1706,7 +1706,7 @@ Public Class RTElement
     End Sub
 
     Public Overridable Sub insertRtProperty(ByVal idx As Integer, ByVal elem As GraphicEditorLibIII.IPropertyElement)
-        RtPropertyList.Insert(PropertyList.Count - idx, elem)
+        RtPropertyList.Insert(RtPropertyList.Count - idx, elem)
     End Sub
 
     Public Overridable Sub removeRtProperty(ByVal elem As GraphicEditorLibIII.IPropertyElement)
@@ -2565,6 +2565,7 @@ Public Class RTElement
         For Each img In images2
             gr.DrawImage(img.img, img.locX - idx1, 0)
         Next img
+        gr.Dispose()
 
         ' OnPaint draws the horizontal strip at y = -15, just above the box. Vertical blocks
         ' use a rotated copy that is drawn 15 pixels to the left of the box.
@@ -2573,7 +2574,9 @@ Public Class RTElement
         Else
             ' The bitmap is copied before rotating, so VariableImage receives the rotated
             ' copy.
+            Dim original As Bitmap = bmp
             bmp = CType(bmp.Clone, Bitmap)
+            original.Dispose()
             bmp.RotateFlip(RotateFlipType.Rotate270FlipNone)
             Me.VariableImage = bmp
         End If
@@ -2605,7 +2608,9 @@ Public Class RTElement
         Dim myPen As New Pen(penColor, 2)
         ' The fill comes first, so the type picture and the strip are drawn over the
         ' background colour.
-        g.FillRectangle(New SolidBrush(fillColor), New Rectangle(0, 0, Width, Height))
+        Dim fillBrush As New SolidBrush(fillColor)
+        g.FillRectangle(fillBrush, New Rectangle(0, 0, Width, Height))
+        fillBrush.Dispose()
 
         If Not ElementImage Is Nothing Then
             g.DrawImage(ElementImage, 0, 0)
@@ -2619,6 +2624,7 @@ Public Class RTElement
         End If
         ' The border is drawn after the pictures so they never cover it.
         g.DrawRectangle(myPen, New Rectangle(0, 0, Width, Height))
+        myPen.Dispose()
 
         ' zeichne Information
         If Orientation = RTOrientation.RT_HORIZONTAL Then
@@ -2824,6 +2830,7 @@ Public Class RTElement
                 g.DrawString(_rightStrings(idx1), Font, textBrush, x3, y4 + heightStr * idx1)
             Next idx1
         End If
+        textBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -2920,7 +2927,7 @@ Public Class RTElement
         If Orientation = RTOrientation.RT_HORIZONTAL Then
             printID_Name_Values(doc, New Rectangle(X - offsetX - 10, Y - offsetY - 25, Width + 20, Height + 35), Font, txtColor)
         Else
-            printID_Name_Values(doc, New Rectangle(X - offsetX - 25, Y - offsetY - 15, Width + 35, Height + 20), Font, txtColor)
+            printID_Name_Values(doc, New Rectangle(X - offsetX - 25, Y - offsetY - 10, Width + 35, Height + 20), Font, txtColor)
         End If
 
     End Sub
