@@ -680,7 +680,7 @@ Public Class RTFormulaBase
         With rtf
             .Head = "W[s]"
             ' k, a and b fill v_1, v_2 and v_3 as in TransferFunction_Signal_Sinus2.
-            .Expression = "((\!\(v\_1\)( s Cos[\!\(v\_2\)] + \!\(v\_3\) Sin[\!\(v\_2\)]))/(\!\(v\_3\) \!\(v\_3\) + s s))"
+            .Expression = "((\!\(v\_1\)( s Cos[\!\(v\_2\)] - \!\(v\_3\) Sin[\!\(v\_2\)]))/(\!\(v\_3\) \!\(v\_3\) + s s))"
         End With
 
         Dim k As New RTVariableNumericValue("k", 1)
