@@ -1591,7 +1591,7 @@ Public Class RTInput
 	End Sub
 
 	Public Overridable Sub insertRtProperty(ByVal idx As Integer, ByVal elem As IPropertyElement)
-		RtPropertyList.Insert(PropertyList.Count - idx, elem)
+		RtPropertyList.Insert(RtPropertyList.Count - idx, elem)
 	End Sub
 
 	Public Overridable Sub removeRtProperty(ByVal elem As IPropertyElement)
@@ -1693,9 +1693,12 @@ Public Class RTInput
 			End If
 		End If
 		'paint ellipse
-		g.FillEllipse(New SolidBrush(bc), New Rectangle(0, 0, Me.Width, Me.Height))
+		Using br As New SolidBrush(bc)
+			g.FillEllipse(br, New Rectangle(0, 0, Me.Width, Me.Height))
+		End Using
 		Dim pen As New Pen(fc, 2)
 		g.DrawEllipse(pen, New Rectangle(0, 0, Me.Width, Me.Height))
+		pen.Dispose()
 
 		'paint triangle
 		Dim up As Integer = CInt(Me.Height / 4)
@@ -1723,6 +1726,7 @@ Public Class RTInput
 		Dim pen2 As New Pen(fc, 1)
 		g.DrawLines(pen2, pts1)
 		g.DrawLines(pen2, pts2)
+		pen2.Dispose()
 
 		'paint texts (name, signal, variables)
 		Me.paintID_Name_Values(g, New Rectangle(-10, -10, Me.Width + 20, Me.Height + 20), Me.Font, tc)
