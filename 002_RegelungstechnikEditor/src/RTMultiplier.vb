@@ -80,6 +80,8 @@ Public Class RTMultiplier
     leftCP = Nothing
     rightCP = Nothing
     bottomCP = Nothing
+    connectionPointTimer.Stop()
+    connectionPointTimer.Dispose()
     MyBase.Dispose()
   End Sub
 
@@ -102,13 +104,18 @@ Public Class RTMultiplier
     End If
 
     Dim pen As New Pen(fcolor, 2)
+    Dim bBrush As New SolidBrush(bcolor)
+    Dim fBrush As New SolidBrush(fcolor)
 
-    gr.FillRectangle(New SolidBrush(bcolor), New Rectangle(0, 0, Me.Width, Me.Height))
+    gr.FillRectangle(bBrush, New Rectangle(0, 0, Me.Width, Me.Height))
     gr.DrawRectangle(pen, New Rectangle(0, 0, Me.Width, Me.Height))
 
     ' The dot is 6x6 and centred. For the 40x40 block it spans 17..23 on both axes.
     Dim eR As Rectangle = New Rectangle(CInt(Me.Width / 2) - 3, CInt(Me.Height / 2) - 3, 6, 6)
-    gr.FillEllipse(New SolidBrush(fcolor), eR)
+    gr.FillEllipse(fBrush, eR)
+    fBrush.Dispose()
+    bBrush.Dispose()
+    pen.Dispose()
 
   End Sub
 
