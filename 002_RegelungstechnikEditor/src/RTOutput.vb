@@ -279,7 +279,9 @@ Public Class RTOutput
         End If
 
 		Dim framePen As New Pen(fCol, 2)
-		g.FillRectangle(New SolidBrush(bCol), New Rectangle(0, 0, Width, Height))
+		Using fillBrush As New SolidBrush(bCol)
+			g.FillRectangle(fillBrush, New Rectangle(0, 0, Width, Height))
+		End Using
 		g.DrawRectangle(framePen, New Rectangle(0, 0, Width, Height))
 
 		' The / operator divides as floating point, and the assignment rounds to Integer. A 40 px
@@ -290,11 +292,13 @@ Public Class RTOutput
 		Dim topY As Integer = Height / 5
 		Dim bottomY As Integer = Height - topY
 
+		framePen.Dispose()
 		framePen = New Pen(fCol)
 		g.DrawRectangle(framePen, leftX, topY, rightX - leftX, bottomY - topY)
 
 		Dim border As Integer = 3
 		g.DrawRectangle(framePen, leftX + border, topY + border, rightX - leftX - 2 * border, bottomY - topY - 2 * border)
+		framePen.Dispose()
 
 		' The label rectangle reaches 10 px beyond the frame on every side, so text stays clear of
 		' the outline.
@@ -475,6 +479,7 @@ Public Class RTOutput
                 g.DrawString(_rightStrings(i), Font, textBrush, posX, posY + lineHeight * i)
             Next i
         End If
+        textBrush.Dispose()
     End Sub
 
 	''' <summary>
