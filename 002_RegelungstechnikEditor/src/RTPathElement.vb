@@ -503,6 +503,7 @@ Public Class RTPathElement
             Dim cross4 = relativerPunkt(center, fp2.MidPoint, 10, 135)
             g.DrawLine(_pen, cross3, cross4)
         End If
+        _pen.Dispose()
 
         ' The labels and the sign need two points. The cross above already has its own guard.
         If PathPoints.Count < 2 Then Exit Sub
@@ -549,7 +550,9 @@ Public Class RTPathElement
         Dim size = g.MeasureString(text, Font)
         ' Centres the text on pos. A sign measuring 8 x 16 is drawn at pos minus (4,8).
         Dim p = New Point(pos.X - CInt(size.Width / 2), pos.Y - CInt(size.Height / 2))
-        g.DrawString(text, Font, New SolidBrush(c), p.X, p.Y)
+        Using signBrush As New SolidBrush(c)
+            g.DrawString(text, Font, signBrush, p.X, p.Y)
+        End Using
     End Sub
 
     ' Zuweisung der Texte
@@ -684,6 +687,7 @@ Public Class RTPathElement
                 g.DrawString(_rightStrings(i), Font, brush, x0, y0 + h * i)
             Next
         End If
+        brush.Dispose()
     End Sub
 
     Public Overrides Sub OnPrint(doc As C1.C1PrintDocument.C1PrintDocument, Optional offsetX As Integer = 0, Optional offsetY As Integer = 0)
