@@ -131,6 +131,10 @@ Public Class RTPictureBox
         bottomleftSP = Nothing
         bottomSP = Nothing
         bottomrightSP = Nothing
+        If (_originalImage IsNot Nothing) Then
+            _originalImage.Dispose()
+            _originalImage = Nothing
+        End If
         MyBase.Dispose()
     End Sub
 
@@ -146,7 +150,11 @@ Public Class RTPictureBox
     End Property
 
     Sub loadImage(ByVal path As String)
-        _originalImage = Image.FromFile(path)
+        Dim oldImage As Image = _originalImage
+        Using fileImage As Image = Image.FromFile(path)
+            _originalImage = New Bitmap(fileImage)
+        End Using
+        If (oldImage IsNot Nothing) Then oldImage.Dispose()
         ' The size is one pixel smaller than the picture because painting fills Width + 1 by
         ' Height + 1. A 100 x 50 picture gives Size 99 x 49 and is drawn into a 100 x 50
         ' rectangle, so no scaling happens.
@@ -167,15 +175,19 @@ Public Class RTPictureBox
             Dim fileok As Boolean = True
 
             Try
-                System.IO.File.Exists(CType(e.newValue, String))
+                fileok = System.IO.File.Exists(CType(e.newValue, String))
             Catch ex As Exception
                 fileok = False
             End Try
 
             If (fileok) Then
                 Dim str As String = CType(e.newValue, String)
-                fileok = (str.EndsWith(".png") OrElse _
-                    str.EndsWith(".bmp"))
+                fileok = (str.EndsWith(".png", System.StringComparison.OrdinalIgnoreCase) OrElse _
+                    str.EndsWith(".bmp", System.StringComparison.OrdinalIgnoreCase))
+                If (fileok) Then
+                    _imagePath = str
+                    Me.loadImage(_imagePath)
+                End If
             End If
 
             ' A rejected value drops the picture and resets both the field and the entry text to
@@ -321,7 +333,9 @@ Public Class RTPictureBox
 
         Dim myPen As Pen = New System.Drawing.Pen(foreCol, 1)
 
-        g.FillRectangle(New SolidBrush(backCol), New Rectangle(0, 0, Width, Height))
+        Using backBrush As New SolidBrush(backCol)
+            g.FillRectangle(backBrush, New Rectangle(0, 0, Width, Height))
+        End Using
         If (_originalImage Is Nothing) Then
             g.DrawRectangle(myPen, New Rectangle(0, 0, Width, Height))
             g.DrawLine(myPen, 0, 0, Width, Height)
@@ -329,10 +343,13 @@ Public Class RTPictureBox
         Else
             ' The clip is one pixel larger than Width x Height to match the Width + 1 by Height +
             ' 1 drawing area used in loadImage and the double-click handler.
-            g.Clip = New Region(New Rectangle(0, 0, Width + 1, Height + 1))
+            Using clipRegion As New Region(New Rectangle(0, 0, Width + 1, Height + 1))
+                g.Clip = clipRegion
+            End Using
             If _strechImage Then
                 Dim myImageAttribute As New Imaging.ImageAttributes()
                 g.DrawImage(_originalImage, New Rectangle(0, 0, Width + 1, Height + 1), 0, 0, _originalImage.Width, _originalImage.Height, GraphicsUnit.Pixel, myImageAttribute, New Graphics.DrawImageAbort(AddressOf dummyAbort))
+                myImageAttribute.Dispose()
 
             Else
                 ' Without stretching, the picture is drawn at its own size and cropped by the
@@ -340,8 +357,11 @@ Public Class RTPictureBox
                 g.DrawImage(_originalImage, 0, 0)
             End If
             ' An empty Region() is infinite, so later drawing is no longer clipped.
-            g.Clip = New Region()
+            Using noClip As New Region()
+                g.Clip = noClip
+            End Using
         End If
+        myPen.Dispose()
 
 
     End Sub
@@ -390,6 +410,8 @@ Public Class RTPictureBox
                 Dim myImageAttribute As New Imaging.ImageAttributes()
                 g.DrawImage(_originalImage, New Rectangle(0, 0, Width + 1, Height + 1), 0, 0, _originalImage.Width, _originalImage.Height, GraphicsUnit.Pixel, myImageAttribute, New Graphics.DrawImageAbort(AddressOf dummyAbort))
 
+                g.Dispose()
+                myImageAttribute.Dispose()
                 Dim s As New C1.C1PrintDocument.C1DocStyle(doc)
                 doc.RenderDirectImage(printX, printY, strechedOriginalImage, Width, Height, s)
             Else
@@ -455,6 +477,7 @@ Public Class RTPictureBox
         If Not reader.GetAttribute("image") Is Nothing Then
             _originalImage = convertStringToImage(reader.GetAttribute("image"))
         End If
+        If (_originalImage Is Nothing) Then _imagePath = KEIN
     End Sub
 
     Overrides Sub postLoadingXML()
