@@ -150,10 +150,14 @@ Public Class RTPreviewControl
         ' except the bottom-right edge.
         r.X += 5
         r.Y += 5
-        g.FillRectangle(New SolidBrush(Color.DarkGray), r)
+        Using br As New SolidBrush(Color.DarkGray)
+            g.FillRectangle(br, r)
+        End Using
         ' Width - 1 and Height - 1 because DrawRectangle covers one pixel more than the given
         ' size.
-        g.DrawRectangle(New Pen(Color.Black), 0, 0, Me.Width - 1, Me.Height - 1)
+        Using p As New Pen(Color.Black)
+            g.DrawRectangle(p, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
         ' Rest wird vom Content gezeichnet ;-)
     End Sub
 
