@@ -138,7 +138,7 @@ Public Class RTPropertySwitchPanel
                     Dim ctrl As Control = it
                     ctrl.Dock = DockStyle.Top
                     Me.BackupPanel.Controls.Add(ctrl)
-                    ctrl.TabIndex = CType(ge, RTInput).PropertyList.Count - 1 - zaehler
+                    ctrl.TabIndex = CType(ge, RTInput).RtPropertyList.Count - 1 - zaehler
                     it.applyLayout()
                     zaehler = zaehler + 1
                 End If
