@@ -97,6 +97,9 @@ Public Class RTSumPoint : Inherits BaseElementConnectable
         rightCP = Nothing
         bottomCP = Nothing
 
+        connectionPointTimer.Stop()
+        connectionPointTimer.Dispose()
+
         MyBase.Dispose()
     End Sub
 
@@ -238,9 +241,12 @@ Public Class RTSumPoint : Inherits BaseElementConnectable
             newBackColor = BackColor
             newTextColor = TextColor
         End If
-        g.FillEllipse(New SolidBrush(newBackColor), New Rectangle(0, 0, Width, Height))
+        Dim bg As New SolidBrush(newBackColor)
+        g.FillEllipse(bg, New Rectangle(0, 0, Width, Height))
+        bg.Dispose()
         Dim p As New Pen(newBorderColor, 2)
         g.DrawEllipse(p, New Rectangle(0, 0, Width, Height))
+        p.Dispose()
         ' The rect is grown by 10 on every side so that labels sit 10 px clear of the circle.
         paintID_Name(g, New Rectangle(-10, -10, Width + 20, Height + 20), Font, newTextColor)
     End Sub
@@ -369,6 +375,7 @@ Public Class RTSumPoint : Inherits BaseElementConnectable
                 g.DrawString(_rightStrings(ti), Font, b, xPos, stringY + (stringHeight * ti))
             Next
         End If
+        b.Dispose()
     End Sub
 
     ' redefine OnDrawRegion method
