@@ -773,7 +773,7 @@ Public Class SimulatorForm
                 S = " \"
             Case 9
                 S = "--"
-                busyTickValue = 1
+                busyTickValue = -1
         End Select
 
         Dim tab As TabPage
@@ -2020,7 +2020,7 @@ Public Class SimulatorForm
                 ' upper
                 res.RenderDirectRectangle(-res.PageSettings.Margins.Left, -res.PageSettings.Margins.Top, 0, res.PageSettings.PaperSize.Height, Color.White, 1, Color.White)
                 ' right lower
-                res.RenderDirectRectangle(res.PageSettings.PaperSize.Width - res.PageSettings.Margins.Right - res.PageSettings.Margins.Right, -res.PageSettings.Margins.Top, res.PageSettings.PaperSize.Width + res.PageSettings.Margins.Right, res.PageSettings.PaperSize.Height, Color.White, 1, Color.White)
+                res.RenderDirectRectangle(res.PageSettings.PaperSize.Width - res.PageSettings.Margins.Left - res.PageSettings.Margins.Right, -res.PageSettings.Margins.Top, res.PageSettings.PaperSize.Width + res.PageSettings.Margins.Right, res.PageSettings.PaperSize.Height, Color.White, 1, Color.White)
                 ' left
                 res.RenderDirectRectangle(-res.PageSettings.Margins.Left, -res.PageSettings.Margins.Top, res.PageSettings.PaperSize.Width, 0, Color.White, 1, Color.White)
                 ' lower
