@@ -580,6 +580,7 @@ Public Class SimulatorGeomData
         Dim gr As System.Drawing.Graphics
         gr = Graphics.FromImage(bmp)
         mpb.SnapShotTo(gr)
+        gr.Dispose()
         Return bmp
     End Function
 
@@ -639,7 +640,7 @@ Public Class SimulatorGeomData
         Dim al As New ArrayList
         Dim i As Integer
         For i = 0 To strparts.Length - 1
-            If strparts(i).Length > 0 Then al.Add(Double.Parse(strparts(i)))
+            If strparts(i).Length > 0 Then al.Add(Double.Parse(strparts(i), System.Globalization.CultureInfo.InvariantCulture))
         Next i
 
         Return DirectCast(al.ToArray(GetType(Double)), Double())
@@ -784,7 +785,7 @@ Public Class SimulatorGeomData
                     Dim fs As New FunctionStyle
                     If reader.GetAttribute("funcStyleColor") IsNot Nothing Then fs.color = convertStringToColor(reader.GetAttribute("funcStyleColor"))
                     If reader.GetAttribute("funcStyleDashing") IsNot Nothing Then fs.dashing = convertStringToDashing(reader.GetAttribute("funcStyleDashing"))
-                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"))
+                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"), System.Globalization.CultureInfo.InvariantCulture)
                     responseFunctionStyle = fs
 
                     If reader.GetAttribute("newHistoryRed") IsNot Nothing Then responseNewHistoryRed = Integer.Parse(reader.GetAttribute("newHistoryRed"))
@@ -820,7 +821,7 @@ Public Class SimulatorGeomData
                                         st.dashing = convertStringToDashing(reader.GetAttribute("dashing"))
                                     End If
                                     If reader.GetAttribute("thickness") IsNot Nothing Then
-                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"))
+                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"), System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                     fh.funcStyle = st
                                     responseHistory.Add(fh)
@@ -891,7 +892,7 @@ Public Class SimulatorGeomData
                     Dim fs As New FunctionStyle
                     If reader.GetAttribute("funcStyleColor") IsNot Nothing Then fs.color = convertStringToColor(reader.GetAttribute("funcStyleColor"))
                     If reader.GetAttribute("funcStyleDashing") IsNot Nothing Then fs.dashing = convertStringToDashing(reader.GetAttribute("funcStyleDashing"))
-                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"))
+                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"), System.Globalization.CultureInfo.InvariantCulture)
                     nyquistFunctionStyle = fs
 
                     If reader.GetAttribute("newHistoryRed") IsNot Nothing Then nyquistNewHistoryRed = Integer.Parse(reader.GetAttribute("newHistoryRed"))
@@ -917,7 +918,7 @@ Public Class SimulatorGeomData
                                         st.dashing = convertStringToDashing(reader.GetAttribute("dashing"))
                                     End If
                                     If reader.GetAttribute("thickness") IsNot Nothing Then
-                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"))
+                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"), System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                     fh.funcStyle = st
                                     nyquistHistory.Add(fh)
@@ -986,7 +987,7 @@ Public Class SimulatorGeomData
                     Dim fs As New FunctionStyle
                     If reader.GetAttribute("funcStyleColor") IsNot Nothing Then fs.color = convertStringToColor(reader.GetAttribute("funcStyleColor"))
                     If reader.GetAttribute("funcStyleDashing") IsNot Nothing Then fs.dashing = convertStringToDashing(reader.GetAttribute("funcStyleDashing"))
-                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"))
+                    If reader.GetAttribute("funcStyleThickness") IsNot Nothing Then fs.thickness = Double.Parse(reader.GetAttribute("funcStyleThickness"), System.Globalization.CultureInfo.InvariantCulture)
                     bodeFunctionStyle = fs
 
                     If reader.GetAttribute("newHistoryRed") IsNot Nothing Then bodeNewHistoryRed = Integer.Parse(reader.GetAttribute("newHistoryRed"))
@@ -1012,7 +1013,7 @@ Public Class SimulatorGeomData
                                         st.dashing = convertStringToDashing(reader.GetAttribute("dashing"))
                                     End If
                                     If reader.GetAttribute("thickness") IsNot Nothing Then
-                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"))
+                                        st.thickness = Double.Parse(reader.GetAttribute("thickness"), System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                     fh.funcStyle = st
                                     bodeHistory.Add(fh)
