@@ -34,6 +34,12 @@ Public Class FileJobTests
         ui.run(Sub() form.C1CommandFileOpen.PerformClick())
         Assert.Equal(10, count(form))
         Assert.Empty(ui.Messages)
+
+        ' A save that fails is passed on, and the diagram stays marked changed.
+        place(form, form.C1CommandToolsElement, 200, 350)
+        form.RtEditorControl1.RTEditor.Document.FileName = dataFile(IO.Path.Combine("fehlt", "kreis.csd"))
+        Assert.ThrowsAny(Of IO.IOException)(Sub() form.C1CommandFileSave.PerformClick())
+        Assert.True(form.RtEditorControl1.RTEditor.Dirty)
     End Sub
 
     <Fact>
@@ -84,6 +90,10 @@ Public Class FileJobTests
         ui.run(Sub() quit = form.doQuit())
         Assert.True(quit)
         Assert.False(IO.File.Exists(dataFile("neu.csd")))
+
+        ' "Yes" with the save dialog cancelled keeps the window open.
+        Call New Ui With {.Answer = "Yes", .FileName = ""}.run(Sub() quit = form.doQuit())
+        Assert.False(quit)
 
         ui.Answer = "Yes"
         ui.FileName = dataFile("neu.csd")

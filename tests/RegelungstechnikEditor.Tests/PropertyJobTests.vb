@@ -63,6 +63,14 @@ Public Class PropertyJobTests
         Assert.Equal(New Size(63, 31), picture.Size)
         Assert.Equal(file, picture.PropertyTextActionEntryImagePath.Value)
         Assert.EndsWith("*", form.Text)
+
+        ' A path typed into the row loads that picture, whatever the case of its extension.
+        Dim typed As String = IO.Path.Combine(Environment.CurrentDirectory, "data", "bild2.PNG")
+        Using bmp As New Bitmap(40, 20)
+            bmp.Save(typed, Imaging.ImageFormat.Png)
+        End Using
+        picture.PropertyTextActionEntryImagePath.firePropertyChangedEvent(New PropertyChangedEvent With {.newValue = typed})
+        Assert.Equal(New Size(39, 19), picture.Size)
     End Sub
 
     <Fact>

@@ -148,6 +148,13 @@ Public Class SimulatorJobTests
                 Assert.True(fc.C1CommandDisplayResolution0.Checked)
                 fc.C1CommandYAxisAutomatic.PerformClick()
                 commands.Add(plotted(fc.MathPictureBox1, "PlotRange->{{0,20},{-2,2}}"))
+                ' A range below zero zooms about its own middle.
+                fc.TextBoxMinY.Text = "-10"
+                raise(fc.TextBoxMinY, "OnLostFocus")
+                fc.TextBoxMaxY.Text = "-5"
+                raise(fc.TextBoxMaxY, "OnLostFocus")
+                fc.TrackBarScale.Value = 1
+                Assert.InRange(-7.5, fc._plotRangeFromY, fc._plotRangeToY)
                 fc.C1CommandAbort.PerformClick()
                 Assert.Null(sim.RTEditor.MathKernel)
                 Assert.Null(fc.MathPictureBox1.Link)

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Plays the user at the program's modal windows while a command runs: a file dialog gets
-''' FileName typed and accepted, a message box gets the button Answer pressed (or is closed) and
+''' FileName typed and accepted (an empty FileName cancels it), a message box gets the button Answer pressed (or is closed) and
 ''' its text kept, and each shown form of a type given to onShown is handed to its body once and
 ''' closed after it, unless the body closed it.
 ''' </summary>
@@ -37,8 +37,12 @@ Friend Class Ui
                                            Dim kind As String = f.GetType().Name
                                            If kind = "DialogForm" AndAlso FileName IsNot Nothing Then
                                                _seen.Add(f)
-                                               f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-                                               f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                                               If FileName.Length = 0 Then
+                                                   f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick()
+                                               Else
+                                                   f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+                                                   f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                                               End If
                                            ElseIf kind.Contains("MessageBox") Then
                                                _seen.Add(f)
                                                Messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
