@@ -978,8 +978,8 @@ Partial Public Class RootLocusFunctionControl
             MaxStrategyRecursions = CType(MaxStrategyRecursions / 1, Integer)
         End If
         ' Positional arguments after the function: the variables s and k, then the step and the
-        ' recursion limit. Replace keeps a dot decimal separator.
-        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture).Replace(",", ".")
+        ' recursion limit. The step is written with a dot and without an exponent.
+        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture)
         funcStr = funcStr & "," & MaxStrategyRecursions.ToString
         funcStr = funcStr & "," & Me.PlotRange
         funcStr = funcStr & ",Frame -> True, Axes -> True, AxesStyle -> {{RGBColor[0, 0,0], AbsoluteThickness[2]}, {RGBColor[0, 0, 0], AbsoluteThickness[2]}}, GridLines -> Automatic"
@@ -1055,7 +1055,7 @@ Partial Public Class RootLocusFunctionControl
             step_ *= 1
             MaxStrategyRecursions = CType(MaxStrategyRecursions / 1, Integer)
         End If
-        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture).Replace(",", ".")
+        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture)
         funcStr = funcStr & "," & MaxStrategyRecursions.ToString
         funcStr = funcStr & "," & Me.PlotRange3D
         funcStr = funcStr & ",AxesLabel-> TraditionalForm /@ {\!\(Re[s]\), \!\(Im[s]\),""\!\(Abs[F\+_\_0[s]]\)""}"
@@ -1126,7 +1126,7 @@ Partial Public Class RootLocusFunctionControl
             step_ *= 1
             MaxStrategyRecursions = CType(MaxStrategyRecursions / 1, Integer)
         End If
-        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture).Replace(",", ".")
+        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture)
         funcStr = funcStr & "," & MaxStrategyRecursions.ToString
         funcStr = funcStr & "," & Me.PlotRange3D
         funcStr = funcStr & ",AxesLabel-> TraditionalForm /@ {\!\(Re[s]\), \!\(Im[s]\),""\!\(Arg[F\+_\_0[s]]\)""}"
@@ -1197,7 +1197,7 @@ Partial Public Class RootLocusFunctionControl
             step_ *= 1
             MaxStrategyRecursions = CType(MaxStrategyRecursions / 1, Integer)
         End If
-        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture).Replace(",", ".")
+        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture)
         funcStr = funcStr & "," & MaxStrategyRecursions.ToString
         funcStr = funcStr & "," & Me.PlotRange3D
         funcStr = funcStr & ",FrameLabel-> TraditionalForm /@ {\!\(Re[s]\), \!\(Im[s]\),"""",""""}"
@@ -1268,7 +1268,7 @@ Partial Public Class RootLocusFunctionControl
             step_ *= 1
             MaxStrategyRecursions = CType(MaxStrategyRecursions / 1, Integer)
         End If
-        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture).Replace(",", ".")
+        funcStr = funcStr & ",s,k," & step_.ToString("0.############################", System.Globalization.CultureInfo.InvariantCulture)
         funcStr = funcStr & "," & MaxStrategyRecursions.ToString
         funcStr = funcStr & "," & Me.PlotRange3D
         funcStr = funcStr & ",FrameLabel-> TraditionalForm /@ {\!\(Re[s]\), \!\(Im[s]\),"""",""""}"
