@@ -3,6 +3,6 @@
 set -e
 cd "$(dirname "$0")"
 bash scripts/printer.sh
-[ -f 002_RegelungstechnikEditor/src/bin/Debug/net48/RegelungstechnikEditor.exe ] || dotnet build RegelungstechnikEditor.slnx -nologo -v q
-cd 002_RegelungstechnikEditor/src/bin/Debug/net48
+[ -f RegelungstechnikEditor/src/bin/Debug/net48/RegelungstechnikEditor.exe ] || dotnet build RegelungstechnikEditor.slnx -nologo -v q
+cd RegelungstechnikEditor/src/bin/Debug/net48
 MONO_IOMAP=all exec mono RegelungstechnikEditor.exe "$@"
