@@ -129,8 +129,12 @@ Public Class RTPropertyNumericVariableEntry
         End If
 
         Dim origVal As Double
-        ' The text field must hold a number that Double.Parse accepts in the current culture.
-        origVal = Double.Parse(_textProperty.Text)
+        ' Text that is not a number in the current culture takes no step; leaving the field
+        ' shows the kept value again.
+        If Not Double.TryParse(_textProperty.Text, origVal) Then
+            Me._lastSliderValue = Me._sliderProperty.Value
+            Exit Sub
+        End If
 
         Dim delta As Long
         Dim sliderVal As Long

@@ -183,9 +183,15 @@ Public Class SimulatorJobTests
                      raise(kp.TextProperty, "OnLostFocus")
                      kp.SliderProperty.Value = 1
                      wheeled = kp.TextProperty.Text
+                     ' A wheel turned while the field still holds text takes no step.
+                     kp.TextProperty.Text = "abc"
+                     kp.SliderProperty.Value = 2
+                     raise(kp.TextProperty, "OnLostFocus")
+                     kp.SliderProperty.Value = 3
+                     wheeled &= ";" & kp.TextProperty.Text
                  End Sub)
         Assert.True(shown)
-        Assert.Equal("4", wheeled)
+        Assert.Equal("4;5", wheeled)
     End Sub
 
     <Fact>
